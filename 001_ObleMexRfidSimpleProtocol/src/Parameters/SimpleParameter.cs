@@ -114,10 +114,9 @@ namespace ObleMex.Rfid.SimpleProtocol.Parameters
                 var bytes = new byte[length];
                 for (int i = 0; i < bytes.Length; i++)
                 {
-                    // Index steps over the length digits on the first pass, then over each byte;
-                    // the step after the loop sets the final position from the start of the field.
-                    index += 2;
-                    bytes[i] = byte.Parse(line.Substring(index, 2), NumberStyles.HexNumber);
+                    // Byte i follows the two length digits; index stays at the start of the field
+                    // until the step after the loop.
+                    bytes[i] = byte.Parse(line.Substring(index + 2 + i * 2, 2), NumberStyles.HexNumber);
                 }
                 Value = Encoding.UTF8.GetString(bytes);
             }
@@ -125,8 +124,7 @@ namespace ObleMex.Rfid.SimpleProtocol.Parameters
             {
                 Value = string.Empty;
             }
-            // The loop moved index by 2 * length when length > 0, so the index here ends up past
-            // the field only for an empty string.
+            // Moves index past the length digits and the string.
             index += (2 + length * 2);
 
             return true;
@@ -298,102 +296,6 @@ namespace ObleMex.Rfid.SimpleProtocol.Parameters
             }
 
             return typeText;
-        }
-    }
-
-    public class SimpleParameterUInt16 : SimpleParameter
-    {
-        /// <summary>
-        /// Creates a new instance of a simple parameter UInt16
-        /// </summary>
-        /// <param name="name">Name of the parameter</param>
-        /// <param name="msbFirst">endian type</param>
-        public SimpleParameterUInt16(string name, bool msbFirst)
-            : base(msbFirst ? SimpleDataType.UInt16MsbFirst : SimpleDataType.UInt16, name)
-        { }
-
-        /// <summary>
-        /// Gets or sets the value of the parameter
-        /// </summary>
-        public ushort Value { get; set; }
-
-        public override void AppendHexTo(StringBuilder commandLine)
-        {
-            bool msbFirst = DataType == SimpleDataType.UInt16MsbFirst;
-            // MSB first writes 0x1234 as "1234"; LSB first writes "3412".
-            commandLine.AppendFormat("{0:X2}", (Value >> (msbFirst ? 8 : 0)) & 0xFF);
-            commandLine.AppendFormat("{0:X2}", (Value >> (msbFirst ? 0 : 8)) & 0xFF);
-        }
-
-        public override bool TryParseHexFrom(string line, ref int index)
-        {
-            if (index + 4 <= (line?.Length ?? 0))
-            {
-                var msbFirst = DataType == SimpleDataType.UInt16MsbFirst;
-                var value = byte.Parse(line.Substring(index, 2), NumberStyles.HexNumber);
-                var value2 = byte.Parse(line.Substring(index + 2, 2), NumberStyles.HexNumber);
-                // Rebuilds the value in the same byte order AppendHexTo writes.
-                Value = (ushort)(value << (msbFirst ? 8 : 0));
-                Value = (ushort)(Value + (value2 << (msbFirst ? 0 : 8)));
-                index += 4;
-                return true;
-            }
-            return false;
-        }
-
-        public override string ToString()
-        {
-            return string.Format("[UInt16: {0}] {1:X4}", Name, Value);
-        }
-    }
-
-    public class SimpleParameterUInt32 : SimpleParameter
-    {
-        /// <summary>
-        /// Creates a new instance of a simple parameter UInt32
-        /// </summary>
-        /// <param name="name">Name of the parameter</param>
-        public SimpleParameterUInt32(string name)
-            : base(SimpleDataType.UInt32, name)
-        { }
-
-        /// <summary>
-        /// Gets or sets the value of the parameter
-        /// </summary>
-        public uint Value { get; set; }
-
-        /// <summary>
-        /// Least significant byte first: 0x12345678 gives "78563412".
-        /// </summary>
-        public override void AppendHexTo(StringBuilder commandLine)
-        {
-            commandLine.AppendFormat("{0:X2}", (Value >> 0) & 0xFF);
-            commandLine.AppendFormat("{0:X2}", (Value >> 8) & 0xFF);
-            commandLine.AppendFormat("{0:X2}", (Value >> 16) & 0xFF);
-            commandLine.AppendFormat("{0:X2}", (Value >> 24) & 0xFF);
-        }
-
-        public override bool TryParseHexFrom(string line, ref int index)
-        {
-            if (index + 8 <= (line?.Length ?? 0))
-            {
-                var value = byte.Parse(line.Substring(index, 2), NumberStyles.HexNumber);
-                var value2 = byte.Parse(line.Substring(index + 2, 2), NumberStyles.HexNumber);
-                var value3 = byte.Parse(line.Substring(index + 4, 2), NumberStyles.HexNumber);
-                var value4 = byte.Parse(line.Substring(index + 6, 2), NumberStyles.HexNumber);
-                // Casts to uint before shifting so the top byte does not overflow int.
-                Value = value + ((uint)value2 << 8);
-                Value += (uint)value3 << 16;
-                Value += (uint)value4 << 24;
-                index += 8;
-                return true;
-            }
-            return false;
-        }
-
-        public override string ToString()
-        {
-            return string.Format("[UInt32: {0}] {1:X8}", Name, Value);
         }
     }
 }
