@@ -16,6 +16,17 @@ Public Class Artifact
         AccessionNumber = AccessionNum
     End Sub
 
+    Public Sub New(ByVal Source As Artifact)
+        RFID = Source.RFID
+        AccessionNumber = Source.AccessionNumber
+        Title = Source.Title
+        Artist = Source.Artist
+        LocationDate = Source.LocationDate
+        Location = Source.Location
+        LocationArea = Source.LocationArea
+        Identity = Source.Identity
+    End Sub
+
     ''' <summary>
     ''' Fields are written in a fixed order, each followed by a tab. RFID is not written. Fields
     ''' that are Nothing become empty text.

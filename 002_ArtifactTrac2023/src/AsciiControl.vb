@@ -659,11 +659,13 @@ Public Class AsciiControl
 	Enum ReaderTask As Byte
 		Idle = 0
 		Initializing = 1	' Set-up
+		NotAssigned = 2
 		AutoScanning = 3	' Scanning for active tags
 		ReadTagID = 4
 		ReadTagData = 5
 		WriteTagData = 6
 		Reset = 7 ' Reset/Abort
+		WriteTagTask = 8
 		''' <summary>
 		''' Stopped and Errored sit at the top of the Byte range, apart from the working states.
 		''' </summary>

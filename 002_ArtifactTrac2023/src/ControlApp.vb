@@ -24,7 +24,7 @@ Class ControlApp
 
     Protected Overrides Sub OnCreateMainForm()
         DebugLog("Creating Main Form")
-        Me.MainForm = New frmRFIDMain
+        Me.MainForm = New frmMain
         DebugLog("Created Main Form")
     End Sub
 

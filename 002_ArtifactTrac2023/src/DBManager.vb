@@ -9,6 +9,20 @@ Imports System.Runtime.CompilerServices
 Public Class DBManager
     Private Const ConnectionTimeOut As String = ";Connection Timeout=3"
 
+    ' Files exchanged with the handheld (each name has one dot: ActiveSyncManager splits on it).
+    Public Const SYSTEM_MOVEITEM_FILE_NAME As String = "MoveItems.txt"
+    Public Const SYSTEM_LOCATION_UPLOAD_FILE_NAME As String = "LocationUpdates.txt"
+    Public Const SYSTEM_LOCATION_FILE_NAME As String = "Locations.txt"
+    Public Const SYSTEM_ITEMS_LOCATION_FILE_NAME As String = "LocationItems.txt"
+    ''' <summary>
+    ''' Records the sync could not put into the database, in SavedFilePath.
+    ''' </summary>
+    Public Const DB_MOVE_LOG_FILE As String = "DBMoveLog.txt"
+    ''' <summary>
+    ''' Ending of the log files in the program's folder that frmPCMain deletes after ten days.
+    ''' </summary>
+    Public Const FileNameStart As String = "_ArtTracDB.log"
+
     ''' <summary>
     ''' Created when the class is first used. The Protected constructor lets only this class and
     ''' derived classes create another.

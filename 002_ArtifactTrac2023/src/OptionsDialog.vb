@@ -24,6 +24,15 @@ Public Class OptionsDialog
 
 #End Region
 
+    ''' <summary>
+    ''' The tree nodes, in order: the index passed to New as SelectedNode.
+    ''' </summary>
+    Public Enum TabPageIndex
+        General = 0
+        Database = 1
+        Reader = 2
+    End Enum
+
 #Region "Form Methods"
 
     ''' <summary>

@@ -1728,6 +1728,7 @@ Partial Public Class eTag4
         BOTHOFF = 0
         LEDON = 4
         AUDIOON = 8
+        eTagBitStream = 16
     End Enum
 
     Public Enum LEDColors As Byte
@@ -1749,6 +1750,8 @@ Partial Public Class eTag4
         SET_BAUDRATE_38400 = 16
         SET_BAUDRATE_57600 = 17
         CMD_MODE_ISO15693 = 18
+        RSSI = 19
+        BuzzesAndLed = 20
     End Enum
 
     Public Enum ReaderType As Byte
@@ -1767,6 +1770,7 @@ Partial Public Class eTag4
         REPORT_UID_32 = 2
         REPORT_UID_36 = 3
         REPORT_UID_64 = 4
+        ReaderSetting = 5
     End Enum
 
     Private Enum ResponseFlag As Byte

@@ -61,19 +61,19 @@ Public Class frmInventory
                 Return
             End If
 
-            If fForm.ButtonText = Nothing Or fForm.ButtonText = "" Then
+            If fForm.Barcode = Nothing Or fForm.Barcode = "" Then
                 WriteToLogFile("Program was not sent an Inventory Location.")
                 BigMessageBox.Show("The selected Inventory location does not exist! Contact your system administrator and give them the location you were looking for." & C_System_Paragraph & "Operation will be aborted!", ProductNameNoVersion, MessageBoxButtons.OKCancel, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
                 Me.Close()
                 Exit Sub
             End If
 
-            If Not ValidateInventoryLocation(fForm.ButtonText) Then
+            If Not ValidateInventoryLocation(fForm.Barcode) Then
                 BigMessageBox.Show("The selected Inventory location does not exist! Contact your system administrator and give them the location you were looking for." & C_System_Paragraph & "Operation will be aborted!", "Error", MessageBoxButtons.OKCancel, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
                 Me.Close()
                 Exit Sub
             End If
-            lblLocation.Text = fForm.ButtonText
+            lblLocation.Text = fForm.Barcode
 
             Dim fForm2 As New LocationArea
 

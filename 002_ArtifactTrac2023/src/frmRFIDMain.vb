@@ -154,7 +154,7 @@ Public Class frmRFIDMain
             Dim frmIdentity As New frmIdentity
             If frmIdentity.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
-            If Not frmIdentity.Status Then
+            If Not frmIdentity.IsValid Then
                 Utilities.WriteToLogFile("Process Dialogs Cancelled.")
                 RenleTro.Windows.Forms.BigMessageBox.Show("Process Dialogs Cancelled.", Constants.RenleTro_ArtifactTrac, MessageBoxButtons.OKCancel, MessageBoxIcon.Error)
                 Return
@@ -190,7 +190,7 @@ Public Class frmRFIDMain
             frmBarcode.ShowDialog()
 
             ' see if they cancelled the barcode read
-            If frmBarcode.BarCodeNumber = Nothing Then
+            If frmBarcode.Barcode = Nothing Then
                 'cancelled
                 Utilities.WriteToLogFile("Barcode Fail.")
                 RenleTro.Windows.Forms.BigMessageBox.Show("Barcode Fail: Process Dialog Cancelled.", Constants.RenleTro_ArtifactTrac, MessageBoxButtons.OKCancel, MessageBoxIcon.Error)
@@ -201,7 +201,7 @@ Public Class frmRFIDMain
             Dim frmWriteTag As New frmWriteTag
             frmWriteTag.maxBlockSize = mMaxBlockSize ' Pass the block size back into the write tag dialog
             frmWriteTag.AutoCloseOnGoodWrite = True
-            frmWriteTag.SetArtifact(frmReadTag.Artifact, frmLocation.SelectedArea, frmIdentity.Identity, frmBarcode.BarCodeNumber)
+            frmWriteTag.SetArtifact(frmReadTag.Artifact, frmLocation.SelectedArea, frmIdentity.Identity, frmBarcode.Barcode)
 
             If frmWriteTag.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
@@ -213,7 +213,7 @@ Public Class frmRFIDMain
 
             'done with all modal dialogs on a single successful read and write.
             'set status to RFID Key and write to file
-            Utilities.WriteToFile(Utilities.RECORD_FILE, UCase(frmReadTag.Artifact.AccessionNumber) & DB_CHAR_DELIMITER & UCase(frmBarcode.BarCodeNumber) & DB_CHAR_DELIMITER & UCase(frmLocation.SelectedArea) & DB_CHAR_DELIMITER & UCase(frmIdentity.Identity) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.RFID) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Title) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Artist) & DB_CHAR_DELIMITER, False)
+            Utilities.WriteToFile(Utilities.RECORD_FILE, UCase(frmReadTag.Artifact.AccessionNumber) & DB_CHAR_DELIMITER & UCase(frmBarcode.Barcode) & DB_CHAR_DELIMITER & UCase(frmLocation.SelectedArea) & DB_CHAR_DELIMITER & UCase(frmIdentity.Identity) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.RFID) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Title) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Artist) & DB_CHAR_DELIMITER, False)
 
             'Call update db form and add update item to incremental backup db.
             Dim frmUpdateDB As New frmUpdateDB(False)
@@ -235,7 +235,7 @@ Public Class frmRFIDMain
             Dim frm As New frmIdentity
             If frm.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
-            If Not frm.Status Then
+            If Not frm.IsValid Then
                 Utilities.WriteToLogFile("Process Dialogs Cancelled.")
                 RenleTro.Windows.Forms.BigMessageBox.Show("Process Dialogs Cancelled.", Constants.RenleTro_ArtifactTrac, MessageBoxButtons.OKCancel, MessageBoxIcon.Error)
 
@@ -251,7 +251,7 @@ Public Class frmRFIDMain
             frmBarcode.ShowDialog()
 
             'cancel out of barcodes
-            If frmBarcode.BarcodeNumber = Nothing Then
+            If frmBarcode.Barcode = Nothing Then
                 Utilities.WriteToLogFile("Barcode Fail.")
                 RenleTro.Windows.Forms.BigMessageBox.Show("Barcode Fail: Process Dialog Cancelled.", Constants.RenleTro_ArtifactTrac, MessageBoxButtons.OKCancel, MessageBoxIcon.Error)
 
@@ -310,7 +310,7 @@ Public Class frmRFIDMain
                 Dim frmWriteTag As New frmWriteTag
                 frmWriteTag.maxBlockSize = mMaxBlockSize 'pass the write tag blocksize back to the write tag dialog
                 frmWriteTag.AutoCloseOnGoodWrite = True
-                frmWriteTag.SetArtifact(frmReadTag.Artifact, frmLocation.SelectedArea, frm.Identity, frmBarcode.BarCodeNumber)
+                frmWriteTag.SetArtifact(frmReadTag.Artifact, frmLocation.SelectedArea, frm.Identity, frmBarcode.Barcode)
 
                 If frmWriteTag.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Do
 
@@ -323,7 +323,7 @@ Public Class frmRFIDMain
                 'done with all modal dialogs on a successful read and write.
 
                 'set status to RFID Key and write to file
-                Utilities.WriteToFile(Utilities.RECORD_FILE, UCase(frmReadTag.Artifact.AccessionNumber) & DB_CHAR_DELIMITER & UCase(frmBarcode.BarCodeNumber) & DB_CHAR_DELIMITER & UCase(frmLocation.SelectedArea) & DB_CHAR_DELIMITER & UCase(frm.Identity) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.RFID) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Title) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Artist) & DB_CHAR_DELIMITER & If(mIsMultiStringMove, "", "MULTI STRING"), mIsMultiStringMove)
+                Utilities.WriteToFile(Utilities.RECORD_FILE, UCase(frmReadTag.Artifact.AccessionNumber) & DB_CHAR_DELIMITER & UCase(frmBarcode.Barcode) & DB_CHAR_DELIMITER & UCase(frmLocation.SelectedArea) & DB_CHAR_DELIMITER & UCase(frm.Identity) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.RFID) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Title) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Artist) & DB_CHAR_DELIMITER & If(mIsMultiStringMove, "", "MULTI STRING"), mIsMultiStringMove)
                 ' From here on the flag is True, so only the first record of a batch gets the
                 ' "MULTI STRING" marker and is written with a False last argument; every later
                 ' record passes True and no marker.

@@ -7,7 +7,7 @@ Imports NAudio.Wave
 Imports USICF
 Imports ObleMex.Rfid.AsciiProtocol
 Imports ObleMex.Rfid.AsciiProtocol.Extensions
-Imports RDINTDll
+Imports Artifact_Trac_2023.RDINTDll
 Imports RenleTro.Windows.Forms
 
 #End Region
