@@ -1,6 +1,16 @@
 #!/bin/bash
-# Builds the whole solution and runs every test (under Mono; xvfb-run gives the forms a display).
+# Builds the whole solution and runs every test under Mono. Without a display, a private Xvfb
+# gives the forms one.
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test ArtifactTrac2023.slnx "$@"
+if [ -z "${DISPLAY:-}" ]; then
+    N=90
+    while [ -e "/tmp/.X$N-lock" ] || [ -e "/tmp/.X11-unix/X$N" ]; do N=$((N + 1)); done
+    Xvfb ":$N" -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+    XVFB=$!
+    trap 'kill $XVFB 2>/dev/null || true' EXIT
+    export DISPLAY=":$N"
+    for _ in $(seq 50); do [ -e "/tmp/.X11-unix/X$N" ] && break; sleep 0.1; done
+fi
+dotnet test ArtifactTrac2023.slnx "$@"

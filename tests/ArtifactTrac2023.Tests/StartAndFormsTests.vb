@@ -1,0 +1,50 @@
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class StartAndFormsTests
+
+    <Fact>
+    Public Sub StartShowsTheSplashThenFrmMain()
+        TestEnvironment.Prepare()
+        Dim Program As Task = StartOnUiThread(Sub() ControlApp.Main(New String() {}))
+
+        Dim Seen As New List(Of String)
+        Dim Main As Form = Nothing
+        Dim Deadline As Date = Date.Now.AddSeconds(30)
+        While Main Is Nothing AndAlso Date.Now < Deadline AndAlso Not Program.IsCompleted
+            Thread.Sleep(50)
+            For Each Shown As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                If Not Seen.Contains(Shown.GetType.Name) Then Seen.Add(Shown.GetType.Name)
+                If TypeOf Shown Is frmMain AndAlso Shown.Visible Then Main = Shown
+            Next
+        End While
+
+        Assert.True(Main IsNot Nothing, String.Join(",", Seen))
+        Assert.True(Seen.IndexOf("frmSplash") >= 0 AndAlso Seen.IndexOf("frmSplash") < Seen.IndexOf("frmMain"), String.Join(",", Seen))
+        Main.BeginInvoke(New MethodInvoker(AddressOf Main.Close))
+        Assert.True(Program.Wait(20000), "the program did not end when frmMain closed")
+    End Sub
+
+    <Fact>
+    Public Sub EveryFormLoadsItsResources()
+        TestEnvironment.Prepare()
+        OnUiThread(Sub()
+                       Dim Forms As Form() = {New frmMain, New frmPCMain, New frmRFIDMain, New OptionsDialog(False, OptionsDialog.TabPageIndex.Reader, HFLFConnection),
+                                              New frmSync(True), New frmSelection("1990.12"), New frmInitiateInventory, New frmUpdateDB(False),
+                                              New LocationArea, New frmIdentity, New frmBarcode, New frmReadTag, New frmWriteTag, New frmRewriteTag,
+                                              New frmInventory, New frmMoveItemDisplay("data", "Movements_01012024.txt")}
+                       For Each Shown As Form In Forms
+                           Assert.NotNull(Shown.Icon)
+                           Shown.Dispose()
+                       Next
+
+                       Using About As New frmAboutBox
+                           About.Show()
+                           Assert.Equal("Version " & GetType(frmAboutBox).Assembly.GetName.Version.ToString, About.LabelVersion.Text)
+                           Assert.NotNull(About.LogoPictureBox.Image)
+                       End Using
+                   End Sub)
+    End Sub
+
+End Class
