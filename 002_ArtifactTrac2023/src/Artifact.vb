@@ -134,8 +134,8 @@ Public Class Artifact
             For Each chr As Char In New Char() {ChrW(10), ChrW(13)}
                 strTagData = strTagData.Replace(chr.ToString, "")
             Next
-            ' Fields are split on character 3.
-            Dim valarray() As String = strTagData.Split(ChrW(3))
+            ' Fields are split on the tab that CreateTagDataString puts after each one.
+            Dim valarray() As String = strTagData.Split(ControlChars.Tab)
             ' With eight or more fields, only the first seven are used.
             If valarray.Length >= 8 Then
                 valArtifact = New Artifact

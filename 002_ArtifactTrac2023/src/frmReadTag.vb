@@ -48,7 +48,7 @@ Public Class frmReadTag
     ''' The gradient runs at 90 degrees from light blue at the top to navy. It covers the full width
     ''' and stops 25 px short of the form height.
     ''' </summary>
-    Private Sub Frave_Paint(sender As Object, e As PaintEventArgs)
+    Private Sub Frave_Paint(sender As Object, e As PaintEventArgs) Handles MyBase.Paint
         Dim rect As Rectangle = New Rectangle(0, 0, Me.Width - 1, Me.Height - 25)
         Dim lineargradientbrush As LinearGradientBrush
         lineargradientbrush = New LinearGradientBrush(rect, Color.FromArgb(127, 153, 228), Color.Navy, 90.0F)
@@ -132,7 +132,7 @@ Public Class frmReadTag
     End Sub
 
 
-    Private Sub ReadTag_Load(sender As Object, e As EventArgs)
+    Private Sub ReadTag_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Try
             btnScan.BackColor = Color.MediumSeaGreen
@@ -156,7 +156,7 @@ Public Class frmReadTag
         Me.Close()
     End Sub
 
-    Private Sub ReadTagId_CloseForm(sender As Object, e As CancelEventArgs)
+    Private Sub ReadTagId_CloseForm(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
         If tmrWorker IsNot Nothing Then
 
             tmrWorker.Dispose()
