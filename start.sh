@@ -8,12 +8,17 @@ ROOT="$(cd "$(dirname "$0")" && pwd)"
 RUN="${RUN_DIR:-$ROOT/run}"
 APP="$ROOT/002_ArtifactTrac2023/src/bin/Debug/net48"
 
-[ -f "$APP/ArtifactTrac2023.exe" ] || dotnet build "$ROOT/ArtifactTrac2023.slnx"
+SIM="$ROOT/stubs/ReaderSimulator/bin/Debug/net48/ReaderSimulator.exe"
+[ -f "$APP/ArtifactTrac2023.exe" ] && [ -f "$SIM" ] || dotnet build "$ROOT/ArtifactTrac2023.slnx"
 
 # The working folder is run/work/app: the program plays Good.wav there, ../accepted.wav and
 # ../../Sounds/*.pcm above it. HOME is run/home, so the settings and the default saved-file
 # folder (beside HOME) stay in run/.
 mkdir -p "$RUN/home" "$RUN/work/app" "$RUN/Sounds"
+SOUNDS="$ROOT/002_ArtifactTrac2023/src/Sounds"
+cp "$SOUNDS"/Good.wav "$SOUNDS"/Bad.wav "$RUN/work/app/"
+cp "$SOUNDS"/accepted.wav "$SOUNDS"/denied.wav "$RUN/work/"
+cp "$SOUNDS"/*.pcm "$SOUNDS"/icaSuccess.wav "$SOUNDS"/errorBell.wav "$SOUNDS"/SuccessfulTagRead.wav "$RUN/Sounds/"
 
 if [ ! -f "$RUN/collection.db" ]; then
     sqlite3 "$RUN/collection.db" < "$ROOT/002_ArtifactTrac2023/src/Database/CollectionDB.sql"
@@ -33,9 +38,17 @@ export OBLEMEX_READER_PORTS="${OBLEMEX_READER_PORTS:-COM6=127.0.0.1:47006}"
 # The Windows Mobile handheld for File sync: present while this folder exists.
 export HANDHELD_DEVICE_DIR="${HANDHELD_DEVICE_DIR:-$RUN/handheld}"
 
+# The simulated readers (stubs/ReaderSimulator): type commands to them by writing lines to
+# run/reader.ctl, e.g.  echo "put E004015000A1B2C3 1990.12|VAULT 3|01/15/2024|Gallery|Sunset|J. Doe|12345" > run/reader.ctl
+# Their log is run/reader.log.
+rm -f "$RUN/reader.ctl"; mkfifo "$RUN/reader.ctl"
+mono "$SIM" --ascii 47006 --control "$RUN/reader.ctl" > "$RUN/reader.log" 2>&1 &
+SIM_PID=$!
+trap 'kill $SIM_PID 2>/dev/null || true' EXIT
+
 cd "$RUN/work/app"
 if [ -n "${DISPLAY:-}" ]; then
-    exec mono "$APP/ArtifactTrac2023.exe" "$@"
+    mono "$APP/ArtifactTrac2023.exe" "$@"
 else
-    exec xvfb-run -a -s "-screen 0 1280x1024x24" mono "$APP/ArtifactTrac2023.exe" "$@"
+    xvfb-run -a -s "-screen 0 1280x1024x24" mono "$APP/ArtifactTrac2023.exe" "$@"
 fi

@@ -381,7 +381,7 @@ Public Class AsciiControl
 			Dim activeMemoryWrite = New Iso15693WriteGenericCommand(startBlock)
 			Dim blockDataTest As Byte()
 			Dim checkProcess As Integer = 1
-			Dim canQuitOutLoop As Boolean = True
+			Dim canQuitOutLoop As Boolean = False
 
 			While finishedWrite = False
 				currentTagCheck = False
@@ -431,9 +431,8 @@ Public Class AsciiControl
 
 					If readGeneric.Response.IsSuccessful Then
 
-						' testString is split into 2-character pairs. checkProcess starts at 1, so
-						' the first match sets canQuitOutLoop to False for the rest of the loop;
-						' until then, blocks are only read and counted as progress, not written.
+						' testString is split into 2-character pairs and checked for "8004";
+						' checkProcess counts the matches. Each block read is then written.
 						If (From r In Enumerable.Range(0, testString.Length \ 2) Select testString.Substring(r * 2, 2)).Contains("8004") Then
 							checkProcess += 1
 							If checkProcess = 2 Then
@@ -451,10 +450,10 @@ Public Class AsciiControl
 
 							commander.ExecuteCommand(New SimpleWriteCommandFix(activeMemoryWrite), activeMemoryWrite.Responder)
 
-							' A block counts as written only when the sent command line contains
-							' "LBT1"; otherwise nothing advances and the same block is tried
+							' A block counts as written only when the reader reports the write
+							' succeeded; otherwise nothing advances and the same block is tried
 							' again.
-							If activeMemoryWrite.LastCommandLine.Contains("LBT1") = True Then
+							If activeMemoryWrite.Response.IsSuccessful Then
 								tagInfoFound = True
 
 								RaiseEvent WriteProgress(Me, currentTagBlock)
@@ -538,7 +537,7 @@ Public Class AsciiControl
 							activeMemoryWrite.BufferSize = 32
 							commander.ExecuteCommand(New SimpleWriteCommandFix(activeMemoryWrite), activeMemoryWrite.Responder)
 
-							If activeMemoryWrite.LastCommandLine.Contains("LBT1") = True Then
+							If activeMemoryWrite.Response.IsSuccessful Then
 								tagInfoFound = True
 
 								RaiseEvent WriteProgress(Me, currentTagBlock)
@@ -665,7 +664,10 @@ Public Class AsciiControl
 		ReadTagData = 5
 		WriteTagData = 6
 		Reset = 7 ' Reset/Abort
-		WriteTagTask = 8
+		''' <summary>
+		''' The reader is ready for the write a form has waiting: the same status as Idle.
+		''' </summary>
+		WriteTagTask = Idle
 		''' <summary>
 		''' Stopped and Errored sit at the top of the Byte range, apart from the working states.
 		''' </summary>

@@ -375,6 +375,7 @@ Public Class frmRewriteTag
                 m_artifact.Identity = txtMovedBy.Text
 
                 'Writes the updated artifact to the tag (all other data is overwritten with the call to write to tag
+                mAsciiMgr.maxBlockSize = maxBlockSize
                 mAsciiMgr.WriteTagData(m_artifact.CreateTagData(), m_artifact.CreateTagData(), System.Text.Encoding.Unicode.GetBytes(m_artifact.RFID), 10000)
 
             End If

@@ -171,6 +171,7 @@ Public Class frmWriteTag
             ' Start the write
             StartWrite()
             btnWrite.Enabled = False
+            mAsciiMgr.maxBlockSize = maxBlockSize
             mAsciiMgr.WriteTagData(inTag.CreateTagData(), outTag.CreateTagData(), System.Text.Encoding.Unicode.GetBytes(inTag.RFID), 10000)
         End If
     End Sub
@@ -224,6 +225,8 @@ Public Class frmWriteTag
     Private Sub mAsciiMgr_RFIDTagDataRead(sender As AsciiControl, data As Byte()) Handles mAsciiMgr.RFIDTagDataRead
         If InvokeRequired Then
             BeginInvoke(New AsciiControl.RFIDTagDataReadDelegate(AddressOf mAsciiMgr_RFIDTagDataRead), sender, data)
+            Exit Sub
+        End If
 
             ' Acts only on reads started for verification, and not after an auto-close has begun.
             If mbReadTag And Not mbCancel Then
@@ -358,7 +361,6 @@ Public Class frmWriteTag
                     End If
                 End If
             End If
-        End If
     End Sub
 
     Private Sub ClearTagInfo()

@@ -16,6 +16,16 @@ Public Module TestEnvironment
             Artifact_Trac_2023.My.Settings.SavedFilePath = Path.Combine(Root, "saved")
             Directory.CreateDirectory(Artifact_Trac_2023.My.Settings.SavedFilePath)
             NewDatabase()
+            ' The working folder, laid out as start.sh lays it out, so the sounds are found.
+            Dim Work As String = Path.Combine(Root, "run", "work", "app")
+            Directory.CreateDirectory(Path.Combine(Root, "run", "Sounds"))
+            Directory.CreateDirectory(Work)
+            For Each Sound As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sounds"))
+                Dim Name As String = Path.GetFileName(Sound)
+                Dim Target As String = If(Name.StartsWith("Good") OrElse Name.StartsWith("Bad"), Work, If(Name.StartsWith("accepted") OrElse Name.StartsWith("denied"), Path.Combine(Root, "run", "work"), Path.Combine(Root, "run", "Sounds")))
+                File.Copy(Sound, Path.Combine(Target, Name), True)
+            Next
+            Environment.CurrentDirectory = Work
             mReady = True
         End SyncLock
     End Sub
@@ -62,8 +72,11 @@ Public Module UiThreads
     Private ReadOnly Queue As New System.Collections.Concurrent.BlockingCollection(Of Action)
     Private ReadOnly Ui As Threading.Thread = StartUiThread()
 
+    Public UiFailures As New List(Of String)
+
     Private Function StartUiThread() As Threading.Thread
         Dim Worker As New Threading.Thread(Sub()
+                                               AddHandler Application.ThreadException, Sub(s, e) UiFailures.Add(e.Exception.ToString)
                                                For Each Work As Action In Queue.GetConsumingEnumerable()
                                                    Work()
                                                Next
