@@ -115,7 +115,7 @@ Public Class frmInventory
             ' use.
             If Not File.Exists(SaveFilePath & "Scanned.txt") Then File.WriteAllText(SaveFilePath & "Scanned.txt", "")
 
-            Dim fileReader As New StreamReader(My.Settings.SavedFilePath & "Scanned.txt")
+            Dim fileReader As New StreamReader(SaveFilePath & "Scanned.txt")
             SearchStr = fileReader.ReadLine
 
             While Not SearchStr Is Nothing
@@ -178,7 +178,7 @@ Public Class frmInventory
             If Not Directory.Exists(SaveFilePath) Then Directory.CreateDirectory(SaveFilePath)
             If Not File.Exists(SaveFilePath & "ArtifactsLocations.txt") Then File.WriteAllText(SaveFilePath & "ArtifactsLocations.txt", "")
 
-            Dim fileReader As New StreamReader(My.Settings.SavedFilePath & "ArtifactsLocations.txt")
+            Dim fileReader As New StreamReader(SaveFilePath & "ArtifactsLocations.txt")
             SearchStr = fileReader.ReadLine
             While Not SearchStr Is Nothing
                 ' Matching is a case-insensitive substring test, so a name contained anywhere in a

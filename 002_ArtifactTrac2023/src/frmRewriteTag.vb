@@ -339,9 +339,6 @@ Public Class frmRewriteTag
             StartScan()
 
             btnRead.Enabled = False
-
-            'If we got a response reset the scanner
-            mAsciiMgr.ReadTagData()
         End If
     End Sub
 

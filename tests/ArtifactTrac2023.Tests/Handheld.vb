@@ -87,6 +87,19 @@ Public Module Handheld
         Return String.Join("; ", Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).Select(Function(f) f.GetType.Name & " " & f.Text & ": " & String.Join(" ", f.Controls.OfType(Of Control).Select(Function(c) c.Text))))
     End Function
 
+    ''' <summary>
+    ''' Closes whatever a failed test left open, so the next test starts on a free UI thread.
+    ''' </summary>
+    Public Sub CloseAll(ByVal Done As Task)
+        Dim Deadline As Date = Date.Now.AddSeconds(20)
+        While Not Done.IsCompleted AndAlso Date.Now < Deadline
+            For Each Left As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToArray()
+                Left.BeginInvoke(New MethodInvoker(AddressOf Left.Close))
+            Next
+            Done.Wait(500)
+        End While
+    End Sub
+
     Public Sub Close(ByVal Shown As Form)
         Shown.BeginInvoke(New MethodInvoker(AddressOf Shown.Close))
     End Sub

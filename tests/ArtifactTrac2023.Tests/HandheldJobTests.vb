@@ -13,14 +13,18 @@ Public Class HandheldJobTests
                                                frmReadTag.ShowDialog()
                                                frmReadTag.Dispose()
                                            End Sub)
-        Dim Shown As frmReadTag = WaitForForm(Of frmReadTag)()
-        WaitUntil(Shown, Function() Shown.lblAccession.Text <> "", "the tag's data")
+        Try
+            Dim Shown As frmReadTag = WaitForForm(Of frmReadTag)()
+            WaitUntil(Shown, Function() Shown.lblAccession.Text <> "", "the tag's data")
 
-        Dim Labels As String() = CType(Shown.Invoke(Function() New String() {Shown.lblTagId.Text, Shown.lblAccession.Text, Shown.lblTitle.Text, Shown.lblArtist.Text,
-                                                                             Shown.lblLocation.Text, Shown.lblLocationDate.Text, Shown.lblLocationArea.Text, Shown.lblMovedBy.Text}), String())
-        Assert.Equal({Uid, "1990.12", "Sunset", "J. Doe", "VAULT 3", New Date(2024, 1, 15).ToShortDateString, "Gallery", "12345"}, Labels)
-        Close(Shown)
-        Assert.True(Done.Wait(10000))
+            Dim Labels As String() = CType(Shown.Invoke(Function() New String() {Shown.lblTagId.Text, Shown.lblAccession.Text, Shown.lblTitle.Text, Shown.lblArtist.Text,
+                                                                                 Shown.lblLocation.Text, Shown.lblLocationDate.Text, Shown.lblLocationArea.Text, Shown.lblMovedBy.Text}), String())
+            Assert.Equal({Uid, "1990.12", "Sunset", "J. Doe", "VAULT 3", New Date(2024, 1, 15).ToShortDateString, "Gallery", "12345"}, Labels)
+            Close(Shown)
+            Assert.True(Done.Wait(10000))
+        Finally
+            CloseAll(Done)
+        End Try
     End Sub
 
     <Fact>
@@ -50,25 +54,98 @@ Public Class HandheldJobTests
                 Utilities.WriteToFile(Utilities.RECORD_FILE, UCase(frmReadTag.Artifact.AccessionNumber) & DB_CHAR_DELIMITER & UCase(frmBarcode.Barcode) & DB_CHAR_DELIMITER & UCase(frmLocation.SelectedArea) & DB_CHAR_DELIMITER & UCase(frmIdentity.Identity) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.RFID) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Title) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Artist) & DB_CHAR_DELIMITER, False)
                 Record = IO.File.ReadAllText(IO.Path.Combine(Artifact_Trac_2023.My.Settings.SavedFilePath, Utilities.RECORD_FILE))
             End Sub)
+        Try
 
-        Dim Identity As frmIdentity = WaitForForm(Of frmIdentity)()
-        Identity.Invoke(Sub()
-                            Identity.txtIdentity.Text = "54321"
-                            Identity.btnEnterId.PerformClick()
-                        End Sub)
-        Answer("Do you want to move the artifact?", DialogResult.Yes)
-        Dim Areas As LocationArea = WaitForForm(Of LocationArea)()
-        Areas.Invoke(Sub()
-                         Areas.cmboxAreas.SelectedItem = "Library"
-                         Areas.btnOK.PerformClick()
-                     End Sub)
-        Dim Scanner As frmBarcode = WaitForForm(Of frmBarcode)()
-        WaitUntil(Scanner, Function() Scanner.lblEvent.Text.StartsWith("Idle"), "the barcode reader")
-        Reader.ScanBarcode("Shelf-9")
+            Dim Identity As frmIdentity = WaitForForm(Of frmIdentity)()
+            Identity.Invoke(Sub()
+                                Identity.txtIdentity.Text = "54321"
+                                Identity.btnEnterId.PerformClick()
+                            End Sub)
+            Answer("Do you want to move the artifact?", DialogResult.Yes)
+            Dim Areas As LocationArea = WaitForForm(Of LocationArea)()
+            Areas.Invoke(Sub()
+                             Areas.cmboxAreas.SelectedItem = "Library"
+                             Areas.btnOK.PerformClick()
+                         End Sub)
+            Dim Scanner As frmBarcode = WaitForForm(Of frmBarcode)()
+            WaitUntil(Scanner, Function() Scanner.lblEvent.Text.StartsWith("Idle"), "the barcode reader")
+            Reader.ScanBarcode("Shelf-9")
 
-        Assert.True(Done.Wait(60000), "the move did not finish; open: " & OpenForms())
-        Assert.Equal("1990.12|SHELF-9|LIBRARY|54321|" & Uid & "|SUNSET|J. DOE|" & vbCrLf, Record)
-        Assert.Equal("1990.12" & vbTab & "Shelf-9" & vbTab & Date.Now.ToString("MM/dd/yyyy") & vbTab & "Library" & vbTab & "Sunset" & vbTab & "J. Doe" & vbTab & "54321" & vbTab, TagText(Tag))
+            Assert.True(Done.Wait(60000), "the move did not finish; open: " & OpenForms())
+            Assert.Equal("1990.12|SHELF-9|LIBRARY|54321|" & Uid & "|SUNSET|J. DOE|" & vbCrLf, Record)
+            Assert.Equal("1990.12" & vbTab & "Shelf-9" & vbTab & Date.Now.ToString("MM/dd/yyyy") & vbTab & "Library" & vbTab & "Sunset" & vbTab & "J. Doe" & vbTab & "54321" & vbTab, TagText(Tag))
+        Finally
+            CloseAll(Done)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RewriteItemReadsEditsAndWritesTheTag()
+        TestEnvironment.Prepare()
+        Dim Tag = PutTag(Uid, Sunset)
+
+        ' REWRITE ITEM, as frmRFIDMain opens it behind the licence check.
+        Dim Done As Task = StartOnUiThread(Sub()
+                                               Dim frmWriteItem As New frmRewriteTag
+                                               frmWriteItem.ShowDialog()
+                                               frmWriteItem.Dispose()
+                                           End Sub)
+        Try
+            Dim Shown As frmRewriteTag = WaitForForm(Of frmRewriteTag)()
+            WaitUntil(Shown, Function() Shown.btnRead.Enabled AndAlso Shown.lblStatus.Text <> "", "the reader")
+            Shown.Invoke(Sub() Shown.btnRead.PerformClick())
+            WaitUntil(Shown, Function() Shown.btnWrite.Enabled, "the tag's data in the boxes")
+            Assert.Equal("Sunset", CStr(Shown.Invoke(Function() Shown.txtTitle.Text)))
+
+            Shown.Invoke(Sub()
+                             Shown.txtTitle.Text = "Sunset at Sea"
+                             Shown.txtLocationDate.Text = New Date(2024, 2, 1).ToShortDateString
+                             Shown.btnWrite.PerformClick()
+                         End Sub)
+            WaitUntil(Shown, Function() Shown.lblStatus.Text = "Write Successful", "the write")
+            Assert.Equal("1990.12" & vbTab & "VAULT 3" & vbTab & "02/01/2024" & vbTab & "Gallery" & vbTab & "Sunset at Sea" & vbTab & "J. Doe" & vbTab & "12345" & vbTab, TagText(Tag))
+            Close(Shown)
+            Assert.True(Done.Wait(10000))
+        Finally
+            CloseAll(Done)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InventoryMarksTheTagsReadAsFound()
+        TestEnvironment.Prepare()
+        Dim Saved As String = Artifact_Trac_2023.My.Settings.SavedFilePath
+        IO.File.WriteAllText(IO.Path.Combine(Saved, "ArtifactsLocations.txt"), "VAULT 3" & vbCrLf)
+        IO.File.WriteAllText(IO.Path.Combine(Saved, "Scanned.txt"), "1990.12,VAULT 3,SUNSET,J. DOE," & Uid & "," & vbCrLf & "1990.13,VAULT 3,DAWN,A. POE,E004015000D4E5F6," & vbCrLf & "1990.14,SHELF 9,DUSK,B. ROE,E004015000010203," & vbCrLf)
+        PutTag(Uid, Sunset)
+
+        ' INVENTORY, as frmRFIDMain opens it behind the licence check.
+        Dim Done As Task = StartOnUiThread(Sub()
+                                               Dim frmInventory As New frmInventory
+                                               frmInventory.ShowDialog()
+                                               frmInventory.Dispose()
+                                           End Sub)
+        Try
+            Dim Scanner As frmBarcode = WaitForForm(Of frmBarcode)()
+            Scanner.Invoke(Sub()
+                               Scanner.txtBarcode.Text = "vault 3"
+                               Scanner.btnOK.PerformClick()
+                           End Sub)
+            Dim Areas As LocationArea = WaitForForm(Of LocationArea)()
+            Areas.Invoke(Sub() Areas.btnOK.PerformClick())
+            Dim Shown As frmInventory = WaitForForm(Of frmInventory)()
+            WaitUntil(Shown, Function() Shown.ListViewItems.Items.Count = 2, "the two items expected at VAULT 3")
+            WaitUntil(Shown, Function() Shown.ListViewItems.Items(0).Text = "FOUND", "the tag on the reader to be found")
+            Assert.False(CBool(Shown.Invoke(Function() Shown.ListViewItems.Items(1).Checked)))
+
+            Shown.Invoke(Sub() Shown.btnExit.BeginInvoke(New MethodInvoker(AddressOf Shown.btnExit.PerformClick)))
+            Answer("Save Changes?", DialogResult.OK)
+            WaitForForm(Of frmUpdateDB)()
+            CloseAll(Done)
+            Assert.True(Done.IsCompleted)
+        Finally
+            CloseAll(Done)
+        End Try
     End Sub
 
 End Class
