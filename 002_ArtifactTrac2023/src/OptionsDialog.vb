@@ -193,10 +193,10 @@ Public Class OptionsDialog
     ''' <param name="node"></param>
     ''' <remarks></remarks>
     Private Sub ShowNodeSettings(node As TreeNode)
-        ' The panel is looked up by a name built from "pnl" plus the node name after its first
-        ' three characters; if no panel has that name, or it is already the one shown, nothing
-        ' changes.
-        Dim NodePanelName As String = "pnl" & node.Name.Substring(3)
+        ' The panel is looked up by a name built from "pnl" plus the node name without its
+        ' "Node" prefix and index digit (NodeRFID2 shows pnlRFID); if no panel has that name, or
+        ' it is already the one shown, nothing changes.
+        Dim NodePanelName As String = "pnl" & node.Name.Substring(4, node.Name.Length - 5)
         Dim NodePanel As Panel = TryCast(FindDescendant(pnlOptions, NodePanelName), Panel)
 
         If Not NodePanel Is Nothing AndAlso Not NodePanel.Equals(vNodePanel) Then
@@ -275,7 +275,7 @@ Public Class OptionsDialog
             mAsciiCtrl.Stop()
 
         Else
-            If cboRFIDPort.SelectedIndex = -1 Then
+            If cboRFIDPort.Text = "" Then
                 MessageBox.Show("Please select a COM Port.", "No Port Set", MessageBoxButtons.OK, MessageBoxIcon.Stop)
                 Exit Sub
             End If

@@ -148,4 +148,111 @@ Public Class HandheldJobTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ConfigureReaderConnectsReadsTestAndSavesThePort()
+        TestEnvironment.Prepare()
+        PutTag(Uid, Sunset)
+        Artifact_Trac_2023.My.Settings.HFLFCOMPort = "COM9"
+
+        ' File > Configure Reader is not behind the licence check: it is used from frmRFIDMain.
+        Dim Done As Task = StartOnUiThread(Sub()
+                                               Using Main As New frmRFIDMain
+                                                   Main.Show()
+                                                   Main.ConfigureDesktopReaderToolStripMenuItem.PerformClick()
+                                               End Using
+                                           End Sub)
+        Try
+            Dim Options As OptionsDialog = WaitForForm(Of OptionsDialog)()
+            WaitUntil(Options, Function() Options.pnlRFID.Visible, "the RFID page")
+            Options.Invoke(Sub()
+                               Options.cboRFIDPort.Text = "COM6"
+                               Options.btnRFIDConnect.PerformClick()
+                           End Sub)
+            WaitUntil(Options, Function() Options.btnRFIDReadTest.Enabled, "the reader to connect")
+            Assert.StartsWith("I see connected RFID at COM6 = ", CStr(Options.Invoke(Function() Options.lstRFIDStatus.Items(0))))
+
+            Options.Invoke(Sub() Options.btnRFIDReadTest.PerformClick())
+            Reader.PullTrigger()
+            WaitUntil(Options, Function() Options.lstRFIDStatus.Items.Contains(Uid), "the trigger's tag")
+
+            Options.Invoke(Sub() Options.btnOK.PerformClick())
+            Assert.True(Done.Wait(20000))
+            Assert.Equal("COM6", Artifact_Trac_2023.My.Settings.HFLFCOMPort)
+        Finally
+            CloseAll(Done)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MultipleMovesMoveEachTagToOneLocation()
+        TestEnvironment.Prepare()
+        Const Uid2 As String = "E004015000D4E5F6"
+        Dim Dawn As String = Sunset.Replace("1990.12", "1990.13").Replace("Sunset", "Dawn")
+        PutTag(Uid, Sunset)
+        Dim Second = Field.Put(Uid2)
+        Second.Load(Dawn.Select(Function(c) CByte(AscW(c))).ToArray())
+        Field.Take(Uid2)
+
+        ' MULTIPLE MOVES, the dialogs as frmRFIDMain opens them behind the licence check: identity,
+        ' area and barcode once, then read and write until the read is cancelled.
+        Dim Records As String = Nothing
+        Dim Done As Task = StartOnUiThread(
+            Sub()
+                Dim frm As New frmIdentity
+                If frm.ShowDialog() = DialogResult.Cancel OrElse Not frm.IsValid Then Return
+                Dim frmLocation As New LocationArea
+                frmLocation.ShowDialog()
+                Dim frmBarcode As New frmBarcode
+                frmBarcode.ShowDialog()
+                If frmBarcode.Barcode = Nothing Then Return
+                Dim IsMultiStringMove As Boolean = False
+                Do
+                    Dim frmReadTag As New frmReadTag
+                    frmReadTag.AutoCloseOnGoodReadAndShowMoveDialog = True
+                    If frmReadTag.ShowDialog() = DialogResult.Cancel Then Exit Do
+                    Dim frmWriteTag As New frmWriteTag
+                    frmWriteTag.maxBlockSize = frmReadTag.maxBlockSize
+                    frmWriteTag.AutoCloseOnGoodWrite = True
+                    frmWriteTag.SetArtifact(frmReadTag.Artifact, frmLocation.SelectedArea, frm.Identity, frmBarcode.Barcode)
+                    If frmWriteTag.ShowDialog() = DialogResult.Cancel OrElse Not frmWriteTag.Status Then Return
+                    Utilities.WriteToFile(Utilities.RECORD_FILE, UCase(frmReadTag.Artifact.AccessionNumber) & DB_CHAR_DELIMITER & UCase(frmBarcode.Barcode) & DB_CHAR_DELIMITER & UCase(frmLocation.SelectedArea) & DB_CHAR_DELIMITER & UCase(frm.Identity) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.RFID) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Title) & DB_CHAR_DELIMITER & UCase(frmReadTag.Artifact.Artist) & DB_CHAR_DELIMITER & If(IsMultiStringMove, "", "MULTI STRING"), IsMultiStringMove)
+                    IsMultiStringMove = True
+                Loop
+                Records = IO.File.ReadAllText(IO.Path.Combine(Artifact_Trac_2023.My.Settings.SavedFilePath, Utilities.RECORD_FILE))
+            End Sub)
+        Try
+            Dim Identity As frmIdentity = WaitForForm(Of frmIdentity)()
+            Identity.Invoke(Sub()
+                                Identity.txtIdentity.Text = "777"
+                                Identity.btnEnterId.PerformClick()
+                            End Sub)
+            Dim Areas As LocationArea = WaitForForm(Of LocationArea)()
+            Areas.Invoke(Sub()
+                             Areas.cmboxAreas.SelectedItem = "Terrace"
+                             Areas.btnOK.PerformClick()
+                         End Sub)
+            Dim Scanner As frmBarcode = WaitForForm(Of frmBarcode)()
+            Scanner.Invoke(Sub()
+                               Scanner.txtBarcode.Text = "Crate 4"
+                               Scanner.btnOK.PerformClick()
+                           End Sub)
+            For Each Moved As String In {Uid, Uid2}
+                Answer("Do you want to move the artifact?", DialogResult.Yes)
+                Dim Writer As frmWriteTag = WaitForForm(Of frmWriteTag)()
+                WaitUntil(Writer, Function() Writer.lblStatus.Text = "Write succeeded!", "the write of " & Moved)
+                Field.Take(Moved)
+                If Moved = Uid Then Field.Put(Uid2)
+            Next
+            Dim Last As frmReadTag = WaitForForm(Of frmReadTag)(60)
+            Last.Invoke(Sub() Last.btnExit.PerformClick())
+
+            Assert.True(Done.Wait(20000))
+            Assert.Equal("1990.12|CRATE 4|TERRACE|777|" & Uid & "|SUNSET|J. DOE|MULTI STRING" & vbCrLf &
+                         "1990.13|CRATE 4|TERRACE|777|" & Uid2 & "|DAWN|J. DOE|" & vbCrLf, Records)
+            Assert.StartsWith("1990.13" & vbTab & "Crate 4" & vbTab, TagText(Second))
+        Finally
+            CloseAll(Done)
+        End Try
+    End Sub
+
 End Class
