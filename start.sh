@@ -41,10 +41,17 @@ export HANDHELD_DEVICE_DIR="${HANDHELD_DEVICE_DIR:-$RUN/handheld}"
 # The simulated readers (stubs/ReaderSimulator): type commands to them by writing lines to
 # run/reader.ctl, e.g.  echo "put E004015000A1B2C3 1990.12|VAULT 3|01/15/2024|Gallery|Sunset|J. Doe|12345" > run/reader.ctl
 # Their log is run/reader.log.
+# The desk reader sits at the far end of a pseudo-terminal pair whose other end is linked as COM4
+# (COMPort) in the working folder, where Mono opens a bare COM4.
 rm -f "$RUN/reader.ctl"; mkfifo "$RUN/reader.ctl"
-mono "$SIM" --ascii 47006 --control "$RUN/reader.ctl" > "$RUN/reader.log" 2>&1 &
+socat pty,raw,echo=0,link="$RUN/work/app/COM4" pty,raw,echo=0,link="$RUN/desk-reader" &
+SOCAT_PID=$!
+for _ in $(seq 50); do [ -e "$RUN/desk-reader" ] && break; sleep 0.1; done
+mono "$SIM" --ascii 47006 --etag4 "$RUN/desk-reader" --control "$RUN/reader.ctl" > "$RUN/reader.log" 2>&1 &
 SIM_PID=$!
-trap 'kill $SIM_PID 2>/dev/null || true' EXIT
+trap 'kill $SIM_PID $SOCAT_PID 2>/dev/null || true' EXIT
+# Mono cannot open a pseudo-terminal as a serial port without this (stubs/ptyshim).
+export LD_PRELOAD="$APP/libptyshim.so"
 
 cd "$RUN/work/app"
 if [ -n "${DISPLAY:-}" ]; then

@@ -13,4 +13,7 @@ if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=":$N"
     for _ in $(seq 50); do [ -e "/tmp/.X11-unix/X$N" ] && break; sleep 0.1; done
 fi
-dotnet test ArtifactTrac2023.slnx "$@"
+dotnet build ArtifactTrac2023.slnx
+# Mono cannot open the desk reader's pseudo-terminal as a serial port without the ptyshim.
+export LD_PRELOAD="$PWD/002_ArtifactTrac2023/src/bin/Debug/net48/libptyshim.so"
+dotnet test ArtifactTrac2023.slnx --no-build "$@"

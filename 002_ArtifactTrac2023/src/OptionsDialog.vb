@@ -173,11 +173,12 @@ Public Class OptionsDialog
         My.Settings.VolumeSlider = volSlide.Volume
         My.Settings.DBConnectionString32 = txtConnectionString.Text.Trim
 
-        ' Any mode value other than "DP120" saves the port to HFLFCOMPort.
-        If mHFLFOrDP120 = "DP120" Then
-            My.Settings.COMPort = cboRFIDPort.Text
-        Else
+        ' The port is saved to the setting GetDefaults showed: HFLFCOMPort for the handheld
+        ' reader's mode, COMPort (the desk reader) for any other.
+        If mHFLFOrDP120 = HFLFConnection Then
             My.Settings.HFLFCOMPort = cboRFIDPort.Text
+        Else
+            My.Settings.COMPort = cboRFIDPort.Text
         End If
 
         My.Settings.Save()

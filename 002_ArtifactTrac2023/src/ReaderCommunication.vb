@@ -145,6 +145,9 @@ Public Class SerialConnection
             ' The handler is attached only after Open succeeds. On failure the port is closed and
             ' nothing is thrown.
             AddHandler SerialPort.DataReceived, AddressOf SerialPort1_DataReceived
+            ' Mono never raises DataReceived, so the port is also read on a thread of its own.
+            Dim Reader As New Threading.Thread(AddressOf ReadPort) With {.IsBackground = True}
+            Reader.Start()
         Catch ex As Exception
             SerialPort.Close()
         End Try
@@ -169,6 +172,22 @@ Public Class SerialConnection
         End Try
         Return True
     End Function
+
+    ''' <summary>
+    ''' Hands on whatever arrives while the port is open; a read that times out is tried again.
+    ''' </summary>
+    Private Sub ReadPort()
+        Dim Data(1023) As Byte
+        While SerialPort.IsOpen
+            Try
+                Dim Qty As Integer = SerialPort.BaseStream.Read(Data, 0, Data.Length)
+                If Qty > 0 Then OnDataRx(Data.Take(Qty).ToArray(), Qty)
+            Catch ex As TimeoutException
+            Catch ex As Exception
+                Exit While
+            End Try
+        End While
+    End Sub
 
     Private Sub SerialPort1_DataReceived(sender As Object, e As IO.Ports.SerialDataReceivedEventArgs)
         Dim Data() As Byte

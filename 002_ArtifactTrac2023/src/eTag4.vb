@@ -297,8 +297,6 @@ Partial Public Class eTag4
                 k += 2
 
                 HandlePacket(pkt)
-
-                k += 1
             End While
         Catch ex As Exception
         End Try

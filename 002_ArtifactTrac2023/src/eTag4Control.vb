@@ -623,10 +623,6 @@ Public Class eTag4Control
                             Array.Copy(BlockData, 0, Data, 128, 128)
                             NumIterations += 1
                         End If
-                        ' This is raised on every pass through this step, whether or not the
-                        ' second half was read. A complete read raises RFIDTagDataRead again in
-                        ' step 2, so listeners receive the same buffer more than once.
-                        RaiseEvent RFIDTagDataRead(Me, Data)
                     Case 2
                         sw.Stop()
                         m_LastCommandTiming = sw.ElapsedMilliseconds

@@ -1,5 +1,6 @@
 // Stand-in for the RFID reader devices: the simulated reader program. It runs the handheld
-// reader (ASCII protocol over TCP) and, in its second mode, the desk reader, and takes typed
+// reader (ASCII protocol over TCP) and, in its second mode, the desk reader (eTag4 frames on a
+// pseudo-terminal); both see the same tags. It takes typed
 // control commands from standard input or from a file such as a FIFO (--control FILE).
 using System;
 using System.IO;
@@ -35,11 +36,15 @@ namespace ReaderSimulator
                         handheld = new AsciiReader(field, int.Parse(args[i + 1]));
                         Console.WriteLine("Handheld reader listening on 127.0.0.1:{0}", handheld.Port);
                         break;
+                    case "--etag4":
+                        ETag4Reader.OnPort(field, args[i + 1]);
+                        Console.WriteLine("Desk reader on {0}", args[i + 1]);
+                        break;
                     case "--control":
                         control = args[i + 1];
                         break;
                     default:
-                        Console.Error.WriteLine("usage: ReaderSimulator [--ascii PORT] [--control FILE]");
+                        Console.Error.WriteLine("usage: ReaderSimulator [--ascii PORT] [--etag4 PTY] [--control FILE]");
                         return 2;
                 }
             }
