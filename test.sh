@@ -16,4 +16,4 @@ fi
 dotnet build ArtifactTrac2023.slnx
 # Mono cannot open the desk reader's pseudo-terminal as a serial port without the ptyshim.
 export LD_PRELOAD="$PWD/002_ArtifactTrac2023/src/bin/Debug/net48/libptyshim.so"
-dotnet test ArtifactTrac2023.slnx --no-build "$@"
+dotnet test ArtifactTrac2023.slnx --no-build --blame-hang-timeout 10m "$@"

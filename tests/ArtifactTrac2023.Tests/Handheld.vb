@@ -57,7 +57,10 @@ Public Module Handheld
     Public Sub WaitUntil(ByVal Shown As Form, ByVal Condition As Func(Of Boolean), ByVal What As String, Optional ByVal Seconds As Integer = 30)
         Dim Deadline As Date = Date.Now.AddSeconds(Seconds)
         While Date.Now < Deadline
-            If CBool(Shown.Invoke(Condition)) Then Return
+            ' BeginInvoke with a bounded wait, so a blocked UI thread fails the test instead of
+            ' hanging it.
+            Dim Asked As IAsyncResult = Shown.BeginInvoke(Condition)
+            If Asked.AsyncWaitHandle.WaitOne(5000) AndAlso CBool(Shown.EndInvoke(Asked)) Then Return
             Threading.Thread.Sleep(100)
         End While
         Throw New TimeoutException("Timed out waiting for " & What & "; open: " & OpenForms() & String.Join(vbLf, UiFailures))

@@ -13,6 +13,15 @@ Public Module TestEnvironment
         SyncLock Root
             If mReady Then Return
             Directory.CreateDirectory(Root)
+            ' Every run starts from the settings' defaults, whatever an earlier run saved.
+            With Artifact_Trac_2023.My.Settings
+                .DBConnectionString32 = "DSN=CollectionDB32;UID=Admin;Pwd="
+                .COMPort = "COM4"
+                .HFLFCOMPort = "COM6"
+                .VolumeSlider = 0.05
+                .MaxBlocksToWrite = 8
+                .LogDebug = False
+            End With
             Artifact_Trac_2023.My.Settings.SavedFilePath = Path.Combine(Root, "saved")
             Directory.CreateDirectory(Artifact_Trac_2023.My.Settings.SavedFilePath)
             NewDatabase()

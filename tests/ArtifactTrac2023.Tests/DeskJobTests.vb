@@ -1,0 +1,126 @@
+Public Class DeskJobTests
+    Private Const Uid As String = "E004015000A1B2C3"
+    ' The tag ID as frmPCMain shows and links it.
+    Private Const TagText As String = "e041500a1b2c3"
+
+    <Fact>
+    Public Sub TheDeskReaderShowsTheTagOnIt()
+        Field.Take(Nothing)
+        Dim Done As Task = Nothing
+        Using Desk As New DeskReader
+        Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
+        Try
+            Field.Put(Uid)
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = TagText, "the tag ID")
+            Field.Take(Uid)
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = "", "the tag ID to clear")
+        Finally
+            CloseAll(Done)
+        End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SearchFillsInTheArtifactWithItsNewestLocation()
+        TestEnvironment.Prepare()
+        TestEnvironment.NewDatabase()
+        AddMovedArtifact("1990.12", "Sunset")
+        Dim Done As Task = Nothing
+        Using Desk As New DeskReader
+        Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
+        Try
+            Search(Shown, "1990.12")
+            WaitUntil(Shown, Function() Shown.txtTitle.Text = "Sunset", "the artifact")
+            Assert.Equal({"J. Doe", "VAULT 3", "Gallery", Date.Today.ToShortDateString}, CType(Shown.Invoke(Function() New String() {Shown.txtArtist.Text, Shown.txtLocation.Text, Shown.txtLocationArea.Text, Shown.txtLocationDate.Text}), String()))
+
+            ' An accession the database lacks lists nothing.
+            Shown.BeginInvoke(New MethodInvoker(Sub() Search(Shown, "1999.99")))
+            Dim Choice As frmSelection = WaitForForm(Of frmSelection)()
+            Assert.Equal(0, CInt(Choice.Invoke(Function() Choice.lsvRecords.Items.Count)))
+            Choice.Invoke(Sub() Choice.btnCancel.PerformClick())
+            WaitUntil(Shown, Function() Shown.txtTitle.Text = "", "the fields to clear")
+        Finally
+            CloseAll(Done)
+        End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveDataWritesTheArtifactToTheTagAndLinksIt()
+        TestEnvironment.Prepare()
+        TestEnvironment.NewDatabase()
+        AddMovedArtifact("1990.12", "Sunset")
+        Dim Tag = PutTag(Uid, "")
+        Dim Done As Task = Nothing
+        Using Desk As New DeskReader
+        Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
+        Try
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = TagText, "the tag ID")
+            Search(Shown, "1990.12")
+            WaitUntil(Shown, Function() Shown.txtTitle.Text = "Sunset", "the artifact")
+            Shown.Invoke(Sub() Shown.btnSaveData.PerformClick())
+            WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Data successfully written to tag.", "the write")
+
+            Assert.StartsWith("1990.12" & vbTab & "VAULT 3" & vbTab & Date.Today.ToString("MM/dd/yyyy") & vbTab & "Gallery" & vbTab & "Sunset" & vbTab & "J. Doe" & vbTab & "123" & vbTab, Handheld.TagText(Tag))
+            Assert.Equal("1990.12", DBManager.GetInstance.getXRefByRFID(TagText).Single.AccessionNumber)
+
+            ' A tag linked to one accession is refused for another.
+            AddMovedArtifact("1990.13", "Dawn")
+            Search(Shown, "1990.13")
+            WaitUntil(Shown, Function() Shown.txtTitle.Text = "Dawn", "the second artifact")
+            Shown.Invoke(Sub() Shown.btnSaveData.PerformClick())
+            Assert.Equal("RFID Tag already has data linked to.", CStr(Shown.Invoke(Function() Shown.ScanStatusLabel.Text)))
+        Finally
+            CloseAll(Done)
+        End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReadTagDataShowsWhatTheTagHolds()
+        TestEnvironment.Prepare()
+        PutTag(Uid, "1990.12" & vbTab & "VAULT 3" & vbTab & "01/15/2024" & vbTab & "Gallery" & vbTab & "Sunset" & vbTab & "J. Doe" & vbTab & "12345" & vbTab)
+        Dim Done As Task = Nothing
+        Using Desk As New DeskReader
+        Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
+        Try
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = TagText, "the tag ID")
+            Shown.Invoke(Sub() Shown.btnReadTagData.PerformClick())
+            WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Tag data read and displayed.", "the tag's data")
+            Assert.Equal({"1990.12", "Sunset", "12345"}, CType(Shown.Invoke(Function() New String() {Shown.txtAccessionNumber.Text, Shown.txtTitle.Text, Shown.txtIdentity.Text}), String()))
+
+            PutTag(Uid, "not an artifact")
+            Shown.Invoke(Sub() Shown.btnReadTagData.PerformClick())
+            WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Unable to parse data from the RFID tag.", "the parse failure")
+        Finally
+            CloseAll(Done)
+        End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConfigureDesktopReaderRestartsOnTheChosenPort()
+        ' COM7: a second name for the desk reader's port.
+        Dim Com7 As String = IO.Path.Combine(Environment.CurrentDirectory, "COM7")
+        If Not IO.File.Exists(Com7) Then Process.Start("ln", "-s " & New IO.FileInfo(IO.Path.Combine(Environment.CurrentDirectory, "COM4")).FullName & " " & Com7).WaitForExit()
+        PutTag(Uid, "")
+        Dim Done As Task = Nothing
+        Using Desk As New DeskReader
+        Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
+        Try
+            Shown.BeginInvoke(New MethodInvoker(AddressOf Shown.ConfigureDesktopReaderToolStripMenuItem.PerformClick))
+            Dim Options As OptionsDialog = WaitForForm(Of OptionsDialog)()
+            WaitUntil(Options, Function() Options.pnlRFID.Visible, "the RFID page")
+            Options.Invoke(Sub()
+                               Options.cboRFIDPort.Text = "COM7"
+                               Options.btnOK.PerformClick()
+                           End Sub)
+            Assert.Equal("COM7", Artifact_Trac_2023.My.Settings.COMPort)
+            WaitUntil(Shown, Function() Shown.lblReaderStatus.Text = "Scanning" AndAlso Shown.txtTagID.Text = TagText, "the reader on COM7")
+        Finally
+            Artifact_Trac_2023.My.Settings.COMPort = "COM4"
+            CloseAll(Done)
+        End Try
+        End Using
+    End Sub
+End Class
