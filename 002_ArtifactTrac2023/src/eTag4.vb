@@ -296,7 +296,12 @@ Partial Public Class eTag4
                 pkt.CRC = BitConverter.ToUInt16(buf, k)
                 k += 2
 
-                HandlePacket(pkt)
+                ' A reply that no command waits for (its event not made yet) must not stop the
+                ' frames after it in this chunk.
+                Try
+                    HandlePacket(pkt)
+                Catch ex As NullReferenceException
+                End Try
             End While
         Catch ex As Exception
         End Try
