@@ -105,7 +105,7 @@ Public Class DBManager
     End Sub
     ''' <summary>
     ''' Returns Nothing when no tag matches but an empty list when the query fails, so callers must
-    ''' check for both. Only the first matching row is read.
+    ''' check for both. Every matching row is read.
     ''' </summary>
     Public Function getXRefByRFID(ByVal RFIDTag As String) As List(Of TagXRef)
         Dim xRefs As New List(Of TagXRef)
@@ -120,7 +120,7 @@ Public Class DBManager
                     Return Nothing
                 Else
 
-                    If pResult.Read Then
+                    While pResult.Read
                         LogMyMessage("Reading data from SELECT")
                         Dim TXRef As New TagXRef
                         If pResult.IsDBNull(0) Then
@@ -134,7 +134,7 @@ Public Class DBManager
                         LogMyMessage("TagID = {0}", TXRef.RFIDTag)
                         LogMyMessage("Adding XRef")
                         xRefs.Add(TXRef)
-                    End If
+                    End While
                 End If
             Catch ex2 As OdbcException
                 LogMyMessage("OdbcException SELECT AccessionNumber, TagID from Tags WHERE TagID = '{0}'" & vbCrLf & "ODBC Error Code: {0}  Message: {1}", ex2.ErrorCode, ex2.Message)
@@ -699,8 +699,8 @@ Public Class DBManager
             Dim gSql As String = "INSERT into Location (AccessionNumber, LocationID, LocationArea, Identity, MediaType, Artist, Title) VALUES ('{0}','{1}','{2}','{3}','{4}','{5}','{6}')"
             ' Changes the caller's Artifact: its Title and Artist keep the doubled quotes after
             ' this call. These two values go into the SQL as prepared here, not through SqlText.
-            Value.Title = Value.Title.Replace("'", "''")
-            Value.Artist = Value.Artist.Replace("'", "''")
+            Value.Title = If(Value.Title, "").Replace("'", "''")
+            Value.Artist = If(Value.Artist, "").Replace("'", "''")
             Dim sql As String = String.Format(gSql, SqlText(Value.AccessionNumber), SqlText(Value.Location), SqlText(Value.LocationArea), SqlText(Value.Identity), "", Value.Artist, Value.Title)
             LogMyMessage("InsertLocation: InsertLocation " & "{0}", sql)
 

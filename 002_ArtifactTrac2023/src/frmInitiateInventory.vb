@@ -31,7 +31,7 @@ Public Class frmInitiateInventory
                 Dim theArtList As List(Of Artifact) = mDBManager.getItemsbyLocation(item.ToString)
                 For Each theArtifact As Artifact In theArtList
                     '4. Add query results to item list box, increment nTotal variable
-                    lstboxItems.Items.Add(String.Format("{0}, {1}, {2}, {3}, {4}", theArtifact.AccessionNumber, theArtifact.Location, theArtifact.Title, theArtifact.Artist, theArtifact.RFID))
+                    lstboxItems.Items.Add(String.Format("{0}, {1}, {2}, {3}, {4},", theArtifact.AccessionNumber, theArtifact.Location, theArtifact.Title, theArtifact.Artist, theArtifact.RFID))
                     nTotal += 1
                 Next
             Next
@@ -118,7 +118,7 @@ Public Class frmInitiateInventory
             For Each item As String In lstboxLocations.Items
                 stringLine = stringLine + item + System.Environment.NewLine
             Next
-            mDBManager.SendToFile("Locations_", stringLine)
+            mDBManager.SendToFile("Locations_00.txt", stringLine)
         Catch ex As Exception
             MessageBox.Show(Me, "Database Error: " + ex.Message, "EXCEPTION")
         End Try
@@ -129,7 +129,7 @@ Public Class frmInitiateInventory
             For Each item As String In lstboxItems.Items
                 stringLine = stringLine + item + System.Environment.NewLine
             Next
-            mDBManager.SendToFile("Items_", stringLine)
+            mDBManager.SendToFile("Items_00.txt", stringLine)
         Catch ex As Exception
             MessageBox.Show(Me, "Database Error: " + ex.Message, "EXCEPTION")
         End Try
@@ -139,7 +139,7 @@ Public Class frmInitiateInventory
         Try
             Dim stringLine As String = ""
             ' Writing an empty string empties the inventory file before scanning starts.
-            mDBManager.SendToFile("Inventory_", stringLine)
+            mDBManager.SendToFile("Inventory_00.txt", stringLine)
         Catch ex As Exception
             MessageBox.Show(Me, "Database Error: " + ex.Message, "EXCEPTION")
         End Try

@@ -234,10 +234,11 @@ Public Class frmInventory
     Private Sub SaveArtifact(ByVal RFID As String, ByVal AccNumber As String, ByVal Location As String)
         WriteToLogFile("Attempting to add scanned item to location list")
 
-        ' The flag decides both the record terminator and the last WriteInFile argument. The first
-        ' save in this form ends its record with CR LF and passes False. Every later save passes
-        ' True and adds no terminator.
-        WriteInFile("Scanned.txt", UCase(AccNumber) & "," & UCase(lblLocation.Text) & "," & UCase(Location) & "," & UCase(RFID) & "," & If(UnknownLocationUseLastLocation, "", Chr(13) & Chr(10)), UnknownLocationUseLastLocation)
+        ' The first save in this form replaces the files (False), every later save appends (True).
+        ' Scanned.txt gets the row as the item list reads it, the inventory file the record that
+        ' frmUpdateDB(True) puts into the database.
+        WriteInFile("Scanned.txt", UCase(AccNumber) & "," & UCase(lblLocation.Text) & ",,," & UCase(RFID) & ",", UnknownLocationUseLastLocation)
+        WriteInFile(Constants.InventoryFileOutputName, UCase(AccNumber) & DB_CHAR_DELIMITER & UCase(lblLocation.Text) & DB_CHAR_DELIMITER & UCase(Location) & DB_CHAR_DELIMITER & DB_CHAR_DELIMITER & UCase(RFID) & DB_CHAR_DELIMITER, UnknownLocationUseLastLocation)
 
         UnknownLocationUseLastLocation = True
     End Sub
@@ -245,9 +246,11 @@ Public Class frmInventory
     Private Sub SaveArtifact(ByVal RFID As String, ByVal AccNumber As String, ByVal Location As String, ByVal Title As String, ByVal Artist As String)
         WriteToLogFile("Attempting to add scanned item to location list")
 
-        ' Writes one record as AccNumber, location label, area, RFID, Title, Artist and a trailing
-        ' comma, all upper-cased. The flag rules are the same as in the shorter overload.
-        WriteInFile("Scanned.txt", UCase(AccNumber) & "," & UCase(lblLocation.Text) & "," & UCase(Location) & "," & UCase(RFID) & "," & UCase(Title) & "," & UCase(Artist) & "," & If(UnknownLocationUseLastLocation, "", Chr(13) & Chr(10)), UnknownLocationUseLastLocation)
+        ' Writes the row as AccNumber, location label, Title, Artist, RFID and a trailing comma, the
+        ' order the item list reads, and the record with the area for the database; all
+        ' upper-cased. The flag rules are the same as in the shorter overload.
+        WriteInFile("Scanned.txt", UCase(AccNumber) & "," & UCase(lblLocation.Text) & "," & UCase(Title) & "," & UCase(Artist) & "," & UCase(RFID) & ",", UnknownLocationUseLastLocation)
+        WriteInFile(Constants.InventoryFileOutputName, UCase(AccNumber) & DB_CHAR_DELIMITER & UCase(lblLocation.Text) & DB_CHAR_DELIMITER & UCase(Location) & DB_CHAR_DELIMITER & DB_CHAR_DELIMITER & UCase(RFID) & DB_CHAR_DELIMITER & UCase(Title) & DB_CHAR_DELIMITER & UCase(Artist) & DB_CHAR_DELIMITER, UnknownLocationUseLastLocation)
 
         UnknownLocationUseLastLocation = True
     End Sub

@@ -166,8 +166,8 @@ Public Class frmUpdateDB
                                     sArtifact.LocationArea = scArrValues(2)
                                     sArtifact.Identity = scArrValues(3)
                                     sArtifact.RFID = scArrValues(4)
-                                    sArtifact.Title = StrConv(scArrValues(5), VbStrConv.ProperCase)
-                                    sArtifact.Artist = StrConv(scArrValues(6), VbStrConv.ProperCase)
+                                    If scArrValues.Length > 5 Then sArtifact.Title = StrConv(scArrValues(5), VbStrConv.ProperCase)
+                                    If scArrValues.Length > 6 Then sArtifact.Artist = StrConv(scArrValues(6), VbStrConv.ProperCase)
                                     LogMessage(String.Format("Inserting Location: {0}, {1}, {2}, {3}, {4}, {5}, {6}, {7} ", _
                                                sArtifact.AccessionNumber, _
                                                sArtifact.Location, sArtifact.LocationDate, _
