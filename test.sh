@@ -7,7 +7,7 @@ export MONO_IOMAP=all
 if [ -z "${DISPLAY:-}" ]; then
     N=90
     while [ -e "/tmp/.X$N-lock" ] || [ -e "/tmp/.X11-unix/X$N" ]; do N=$((N + 1)); done
-    Xvfb ":$N" -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+    Xvfb ":$N" -screen 0 1280x1024x24 -nolisten tcp > /tmp/xvfb-test.log 2>&1 &
     XVFB=$!
     trap 'kill $XVFB 2>/dev/null || true' EXIT
     export DISPLAY=":$N"

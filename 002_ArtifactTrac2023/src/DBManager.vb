@@ -327,11 +327,11 @@ Public Class DBManager
                     Dim artif As New Artifact
                     artif.AccessionNumber = DbTrim(pResult(0).ToString.Trim(TrimChars))
                     ' Rows arrive newest first, so the first row is kept and later ones are
-                    ' skipped by ContainsKey. A later row dated on or after the kept one, counted
+                    ' skipped by ContainsKey. Only a later row dated after the kept one, counted
                     ' in whole days by DateDiff, removes the kept entry so that this row replaces
-                    ' it. A second record on the same day is one example.
+                    ' it.
                     If Not pResult.IsDBNull(2) And results.Count > 0 Then
-                        If DateDiff("d", lastDate, CDate(pResult(2))) >= 0 Then
+                        If DateDiff("d", lastDate, CDate(pResult(2))) > 0 Then
                             ' remove the data that is at 0
                             results.RemoveAt(0)
                         End If

@@ -73,8 +73,9 @@ Public Module Handheld
         Dim Deadline As Date = Date.Now.AddSeconds(Seconds)
         While Date.Now < Deadline
             For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If Box.GetType Is GetType(Form) AndAlso Box.Visible Then
-                    Dim Message As String = CStr(Box.Invoke(Function() String.Join(" ", Box.Controls.OfType(Of Label).Select(Function(l) l.Text))))
+                ' BigMessageBox is a plain Form; Windows Forms' own MessageBox is matched by caption.
+                If Box.GetType.Namespace = "System.Windows.Forms" AndAlso Box.Visible Then
+                    Dim Message As String = CStr(Box.Invoke(Function() Box.Text & " " & String.Join(" ", Box.Controls.OfType(Of Label).Select(Function(l) l.Text))))
                     If Message.Contains(Text) Then
                         Box.BeginInvoke(New MethodInvoker(Sub() Box.DialogResult = Result))
                         Return Message
