@@ -125,11 +125,11 @@ Public Class ActiveSyncManager
     End Property
 
     Public Sub RAPIConnect()
-
+        If Not mRAPI.Connected Then mRAPI.Connect()
     End Sub
 
     Public Sub RAPIDisconnect()
-
+        If mRAPI IsNot Nothing Then mRAPI.Disconnect()
     End Sub
 
     ''' <summary>
@@ -150,6 +150,9 @@ Public Class ActiveSyncManager
         End If
         m_bStopping = False
         m_ManagerActive = True
+        ' The device link, and the ActiveSync state that tells when a device is there.
+        mRAPI = New RAPI
+        mASync = New ActiveSync
 
     End Sub
     ''' <summary>
@@ -279,9 +282,7 @@ Public Class ActiveSyncManager
     End Sub
 
     Public Sub MoveCurrentItemsDB()
-        ' Reads the fixed-name file in APP_INSTALL_DIR, not the time-stamped copy made by
-        ' getMoveItems.
-        m_LastMoveItemsFile = DBManager.SYSTEM_ITEMS_LOCATION_FILE_NAME
+        ' Reads the time-stamped copy in APP_INSTALL_DIR that getMoveItems made last.
         MoveItemsDB(m_LastMoveItemsFile, FileRecordType.MoveItem)
     End Sub
 
@@ -407,8 +408,7 @@ Public Class ActiveSyncManager
     End Sub
 
     Public Sub CurrentLocationUpdatesDB()
-        ' Same as above: the fixed-name upload file is processed, not the time-stamped copy.
-        m_LastLocationUpdatesFile = DBManager.SYSTEM_LOCATION_UPLOAD_FILE_NAME
+        ' Same as above: the time-stamped copy that getLocationUpdates made last is processed.
         CopyItemsToDB(m_LastLocationUpdatesFile, FileRecordType.LocationUpdate, True)
     End Sub
     Private Function getUploadFileName(ByVal sOriginalFile As String) As String

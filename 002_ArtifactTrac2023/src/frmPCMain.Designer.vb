@@ -27,6 +27,8 @@ Partial Class frmPCMain
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.FileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ItemSyncToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.GetHandheldFilesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.SendHandheldFilesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator()
         Me.LocationInventoryToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ConfigureDesktopReaderToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -85,7 +87,7 @@ Partial Class frmPCMain
         '
         'FileToolStripMenuItem
         '
-        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ItemSyncToolStripMenuItem, Me.ToolStripMenuItem1, Me.LocationInventoryToolStripMenuItem, Me.ConfigureDesktopReaderToolStripMenuItem, Me.ToolStripMenuItem2, Me.ExitToolStripMenuItem})
+        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ItemSyncToolStripMenuItem, Me.GetHandheldFilesToolStripMenuItem, Me.SendHandheldFilesToolStripMenuItem, Me.ToolStripMenuItem1, Me.LocationInventoryToolStripMenuItem, Me.ConfigureDesktopReaderToolStripMenuItem, Me.ToolStripMenuItem2, Me.ExitToolStripMenuItem})
         Me.FileToolStripMenuItem.Name = "FileToolStripMenuItem"
         Me.FileToolStripMenuItem.Size = New System.Drawing.Size(37, 20)
         Me.FileToolStripMenuItem.Text = "File"
@@ -100,6 +102,18 @@ Partial Class frmPCMain
         '
         Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
         Me.ToolStripMenuItem1.Size = New System.Drawing.Size(209, 6)
+        '
+        'GetHandheldFilesToolStripMenuItem
+        '
+        Me.GetHandheldFilesToolStripMenuItem.Name = "GetHandheldFilesToolStripMenuItem"
+        Me.GetHandheldFilesToolStripMenuItem.Size = New System.Drawing.Size(212, 22)
+        Me.GetHandheldFilesToolStripMenuItem.Text = "Get Files From Handheld"
+        '
+        'SendHandheldFilesToolStripMenuItem
+        '
+        Me.SendHandheldFilesToolStripMenuItem.Name = "SendHandheldFilesToolStripMenuItem"
+        Me.SendHandheldFilesToolStripMenuItem.Size = New System.Drawing.Size(212, 22)
+        Me.SendHandheldFilesToolStripMenuItem.Text = "Send Files To Handheld"
         '
         'LocationInventoryToolStripMenuItem
         '
@@ -611,5 +625,7 @@ Partial Class frmPCMain
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
     Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents GetHandheldFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SendHandheldFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ItemSyncToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 End Class

@@ -414,6 +414,15 @@ Public Class frmPCMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' File > Get Files From Handheld and Send Files To Handheld: the ActiveSync transfer screen.
+    ''' </summary>
+    Private Sub HandheldFilesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GetHandheldFilesToolStripMenuItem.Click, SendHandheldFilesToolStripMenuItem.Click
+        Using Sync As New frmSync(sender Is GetHandheldFilesToolStripMenuItem)
+            Sync.ShowDialog()
+        End Using
+    End Sub
+
     Private Sub LocationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LocationInventoryToolStripMenuItem.Click
         If mRdrMgr IsNot Nothing Then
             mRdrMgr.AutoScanning = False

@@ -54,7 +54,7 @@ Public Class frmSync
             pnlToHandHeld.Location = New System.Drawing.Point(0, 0)
             Me.Size = New Size(426, 218)
 
-            btnTranferFiles.Text = "Get Files From HandHeld"
+            btnTranferFiles.Text = "Send Files To HandHeld"
             ' The database buttons only apply to files pulled from the device.
             btnLocationUpdates.Visible = False
             btnMoveItems.Visible = False
@@ -330,6 +330,9 @@ Public Class frmSync
         If mAsyncMgr IsNot Nothing Then
             ' mAsyncMgr is Nothing if Load never reached GetInstance.
             mAsyncMgr.StopWithWait()
+            ' The manager is shared: letting go of it removes this form's handlers, so its
+            ' events no longer reach a closed form when frmSync is opened again.
+            mAsyncMgr = Nothing
         End If
     End Sub
 

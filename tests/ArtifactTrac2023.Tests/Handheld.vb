@@ -41,9 +41,10 @@ Public Module Handheld
     ''' <summary>
     ''' Waits until a form of type T is shown and returns it.
     ''' </summary>
-    Public Function WaitForForm(Of T As Form)(Optional ByVal Seconds As Integer = 20) As T
+    Public Function WaitForForm(Of T As Form)(Optional ByVal Seconds As Integer = 20, Optional ByVal Done As Task = Nothing) As T
         Dim Deadline As Date = Date.Now.AddSeconds(Seconds)
         While Date.Now < Deadline
+            If Done IsNot Nothing AndAlso Done.IsFaulted Then Throw Done.Exception.InnerException
             Dim Found As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
             If Found IsNot Nothing Then Return Found
             Threading.Thread.Sleep(50)
