@@ -5,13 +5,13 @@ set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 if [ -z "${DISPLAY:-}" ]; then
-    N=90
-    while [ -e "/tmp/.X$N-lock" ] || [ -e "/tmp/.X11-unix/X$N" ]; do N=$((N + 1)); done
-    Xvfb ":$N" -screen 0 1280x1024x24 -nolisten tcp > /tmp/xvfb-test.log 2>&1 &
+    # Xvfb picks a free display itself and writes its number to the file.
+    rm -f /tmp/xvfb-test.display
+    Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3> /tmp/xvfb-test.display 2> /tmp/xvfb-test.log &
     XVFB=$!
     trap 'kill $XVFB 2>/dev/null || true' EXIT
-    export DISPLAY=":$N"
-    for _ in $(seq 50); do [ -e "/tmp/.X11-unix/X$N" ] && break; sleep 0.1; done
+    for _ in $(seq 100); do [ -s /tmp/xvfb-test.display ] && break; sleep 0.1; done
+    export DISPLAY=":$(head -1 /tmp/xvfb-test.display)"
 fi
 dotnet build ArtifactTrac2023.slnx
 # Mono cannot open the desk reader's pseudo-terminal as a serial port without the ptyshim.
