@@ -4,11 +4,12 @@ Imports System.Threading
 
 Public Class StartAndFormsTests
 
-    <Fact>
-    Public Sub StartShowsTheSplashThenFrmMain()
-        TestEnvironment.Prepare()
-        Dim Program As Task = StartOnUiThread(Sub() ControlApp.Main(New String() {}))
-
+    ''' <summary>
+    ''' Starts the program as its Sub Main does, waits for frmMain and closes it; returns the forms
+    ''' seen, in the order they showed.
+    ''' </summary>
+    Private Shared Function RunProgram(ByVal ParamArray Args As String()) As List(Of String)
+        Dim Program As Task = StartOnUiThread(Sub() ControlApp.Main(Args))
         Dim Seen As New List(Of String)
         Dim Main As Form = Nothing
         Dim Deadline As Date = Date.Now.AddSeconds(30)
@@ -21,9 +22,21 @@ Public Class StartAndFormsTests
         End While
 
         Assert.True(Main IsNot Nothing, String.Join(",", Seen))
-        Assert.True(Seen.IndexOf("frmSplash") >= 0 AndAlso Seen.IndexOf("frmSplash") < Seen.IndexOf("frmMain"), String.Join(",", Seen))
         Main.BeginInvoke(New MethodInvoker(AddressOf Main.Close))
         Assert.True(Program.Wait(20000), "the program did not end when frmMain closed")
+        Return Seen
+    End Function
+
+    <Fact>
+    Public Sub StartWithDebugShowsTheSplashThenFrmMainAndWritesTheDebugLog()
+        TestEnvironment.Prepare()
+        ' The program runs once a process; with -DEBUG it keeps the debug log on.
+        Dim Seen As List(Of String) = RunProgram("-DEBUG")
+        Assert.True(Seen.IndexOf("frmSplash") >= 0 AndAlso Seen.IndexOf("frmSplash") < Seen.IndexOf("frmMain"), String.Join(",", Seen))
+        Assert.True(Artifact_Trac_2023.My.Settings.LogDebug)
+        Dim Log As String = IO.Path.Combine(ControlApp.LogDirectory, "logifyNET - DEFAULT.txt", "Debug_" & Date.Now.ToString("yyyyMMdd") & ".log")
+        Assert.Contains("Created Main Form", IO.File.ReadAllText(Log))
+        Artifact_Trac_2023.My.Settings.LogDebug = False
     End Sub
 
     <Fact>
