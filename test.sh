@@ -9,7 +9,7 @@ if [ -z "${DISPLAY:-}" ]; then
     rm -f /tmp/xvfb-test.display
     Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3> /tmp/xvfb-test.display 2> /tmp/xvfb-test.log &
     XVFB=$!
-    trap 'kill $XVFB 2>/dev/null || true' EXIT
+    trap 'kill $XVFB 2>/dev/null; wait $XVFB 2>/dev/null || true' EXIT
     for _ in $(seq 100); do [ -s /tmp/xvfb-test.display ] && break; sleep 0.1; done
     export DISPLAY=":$(head -1 /tmp/xvfb-test.display)"
 fi

@@ -175,7 +175,15 @@ Public Class HandheldJobTests
             Reader.PullTrigger()
             WaitUntil(Options, Function() Options.lstRFIDStatus.Items.Contains(Uid), "the trigger's tag")
 
-            Options.Invoke(Sub() Options.btnOK.PerformClick())
+            ' Auto Config checks each port the machine lists and ends with Done.
+            Options.Invoke(Sub() Options.btnRFIDAutoConfig.PerformClick())
+            WaitUntil(Options, Function() Options.lstRFIDStatus.Items.Contains("Done."), "Auto Config")
+            Assert.Equal("Auto-configuring RFID...", CStr(Options.Invoke(Function() Options.lstRFIDStatus.Items(0))))
+
+            Options.Invoke(Sub()
+                               Options.cboRFIDPort.Text = "COM6"
+                               Options.btnOK.PerformClick()
+                           End Sub)
             Assert.True(Done.Wait(20000))
             Assert.Equal("COM6", Artifact_Trac_2023.My.Settings.HFLFCOMPort)
         Finally
