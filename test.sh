@@ -14,6 +14,8 @@ if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=":$(head -1 /tmp/xvfb-test.display)"
 fi
 dotnet build ArtifactTrac2023.slnx
+# The tests set the settings they use; settings a run before saved are not kept.
+rm -rf "$HOME/.local/share/Mono development team/ArtifactTrac2023.Tests_"*
 # Mono cannot open the desk reader's pseudo-terminal as a serial port without the ptyshim.
 export LD_PRELOAD="$PWD/002_ArtifactTrac2023/src/bin/Debug/net48/libptyshim.so"
 dotnet test ArtifactTrac2023.slnx --no-build --blame-hang-timeout 10m "$@"

@@ -175,17 +175,28 @@ Public Class HandheldJobTests
             Reader.PullTrigger()
             WaitUntil(Options, Function() Options.lstRFIDStatus.Items.Contains(Uid), "the trigger's tag")
 
-            ' Auto Config checks each port the machine lists and ends with Done.
+            Options.Invoke(Sub() Options.btnOK.PerformClick())
+            Assert.True(Done.Wait(20000))
+            Assert.Equal("COM6", Artifact_Trac_2023.My.Settings.HFLFCOMPort)
+        Finally
+            CloseAll(Done)
+        End Try
+
+        ' Auto Config checks each port the machine lists and ends with Done.
+        Done = StartOnUiThread(Sub()
+                                   Using Main As New frmRFIDMain
+                                       Main.Show()
+                                       Main.ConfigureDesktopReaderToolStripMenuItem.PerformClick()
+                                   End Using
+                               End Sub)
+        Try
+            Dim Options As OptionsDialog = WaitForForm(Of OptionsDialog)()
+            WaitUntil(Options, Function() Options.pnlRFID.Visible, "the RFID page")
             Options.Invoke(Sub() Options.btnRFIDAutoConfig.PerformClick())
             WaitUntil(Options, Function() Options.lstRFIDStatus.Items.Contains("Done."), "Auto Config")
             Assert.Equal("Auto-configuring RFID...", CStr(Options.Invoke(Function() Options.lstRFIDStatus.Items(0))))
-
-            Options.Invoke(Sub()
-                               Options.cboRFIDPort.Text = "COM6"
-                               Options.btnOK.PerformClick()
-                           End Sub)
+            Options.Invoke(Sub() Options.btnCancel.PerformClick())
             Assert.True(Done.Wait(20000))
-            Assert.Equal("COM6", Artifact_Trac_2023.My.Settings.HFLFCOMPort)
         Finally
             CloseAll(Done)
         End Try

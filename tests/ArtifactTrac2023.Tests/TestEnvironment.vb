@@ -21,6 +21,9 @@ Public Module TestEnvironment
                 .VolumeSlider = 0.05
                 .MaxBlocksToWrite = 8
                 .LogDebug = False
+                ' As on any start after the first, so the program's one-time Upgrade (which reloads
+                ' the saved settings) does not run.
+                .SettingsUpgraded = True
             End With
             Artifact_Trac_2023.My.Settings.SavedFilePath = Path.Combine(Root, "saved")
             Directory.CreateDirectory(Artifact_Trac_2023.My.Settings.SavedFilePath)
