@@ -129,4 +129,16 @@ Public Class DatabaseJobTests
             CloseAll(Done)
         End Try
     End Sub
+    <Fact>
+    Public Sub SendToFileKeepsEarlierVersionsUnderHigherNumbers()
+        TestEnvironment.Prepare()
+        For Each Old As String In Directory.GetFiles(Artifact_Trac_2023.My.Settings.SavedFilePath, "Items_*")
+            File.Delete(Old)
+        Next
+        Dim Db As DBManager = DBManager.GetInstance
+        Db.SendToFile("Items_00.txt", "first")
+        Db.SendToFile("Items_00.txt", "second")
+        Db.SendToFile("Items_00.txt", "third")
+        Assert.Equal({"third", "second", "first"}, {"00", "01", "02"}.Select(Function(n) File.ReadAllText(Saved("Items_" & n & ".txt"))))
+    End Sub
 End Class
