@@ -13,8 +13,8 @@ SIM="$ROOT/stubs/ReaderSimulator/bin/Debug/net48/ReaderSimulator.exe"
 
 # The working folder is run/work/app: the program plays Good.wav there, ../accepted.wav and
 # ../../Sounds/*.pcm above it. HOME is run/home, so the settings and the default saved-file
-# folder (beside HOME) stay in run/.
-mkdir -p "$RUN/home" "$RUN/work/app" "$RUN/Sounds"
+# folder (beside HOME, made here) stay in run/.
+mkdir -p "$RUN/home" "$RUN/work/app" "$RUN/Sounds" "$RUN/EXAMPLE/EXAMPLE.db"
 SOUNDS="$ROOT/002_ArtifactTrac2023/src/Sounds"
 cp "$SOUNDS"/Good.wav "$SOUNDS"/Bad.wav "$RUN/work/app/"
 cp "$SOUNDS"/accepted.wav "$SOUNDS"/denied.wav "$RUN/work/"
