@@ -2,6 +2,34 @@ Imports System.IO
 Imports ReaderSimulator
 
 ''' <summary>
+''' A pseudo-terminal pair made with socat, each end linked at the path given, as start.sh makes
+''' the desk reader's.
+''' </summary>
+Public Class PtyPair
+    Implements IDisposable
+
+    Private ReadOnly mSocat As Process
+
+    Public Sub New(ByVal HostEnd As String, ByVal FarEnd As String)
+        File.Delete(HostEnd)
+        File.Delete(FarEnd)
+        mSocat = Process.Start(New ProcessStartInfo("socat", $"pty,raw,echo=0,link={HostEnd} pty,raw,echo=0,link={FarEnd}") With {.UseShellExecute = False})
+        For i As Integer = 1 To 50
+            If File.Exists(HostEnd) AndAlso File.Exists(FarEnd) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Ends socat with SIGTERM, so it removes its links.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Process.Start("kill", mSocat.Id.ToString).WaitForExit()
+        mSocat.WaitForExit()
+    End Sub
+End Class
+
+''' <summary>
 ''' The simulated desk reader at the far end of a pseudo-terminal pair whose other end is COM4 in
 ''' the working folder, as start.sh sets it up; each test gets a pair of its own.
 ''' </summary>
@@ -9,19 +37,13 @@ Public Class DeskReader
     Implements IDisposable
 
     Private ReadOnly mReader As ETag4Reader
-    Private ReadOnly mSocat As Process
+    Private ReadOnly mPty As PtyPair
 
     Public Sub New()
         TestEnvironment.Prepare()
         Dim Unused = Handheld.Reader
         Dim SimEnd As String = Path.Combine(TestEnvironment.Root, "desk-reader")
-        File.Delete(SimEnd)
-        File.Delete(Path.Combine(Environment.CurrentDirectory, "COM4"))
-        mSocat = Process.Start(New ProcessStartInfo("socat", $"pty,raw,echo=0,link={Path.Combine(Environment.CurrentDirectory, "COM4")} pty,raw,echo=0,link={SimEnd}") With {.UseShellExecute = False})
-        For i As Integer = 1 To 50
-            If File.Exists(SimEnd) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
+        mPty = New PtyPair(Path.Combine(Environment.CurrentDirectory, "COM4"), SimEnd)
         mReader = ETag4Reader.OnPort(Handheld.Field, SimEnd)
         Artifact_Trac_2023.My.Settings.COMPort = "COM4"
     End Sub
@@ -42,8 +64,7 @@ Public Class DeskReader
 
     Public Sub Dispose() Implements IDisposable.Dispose
         mReader.Dispose()
-        Process.Start("kill", mSocat.Id.ToString).WaitForExit()
-        mSocat.WaitForExit()
+        mPty.Dispose()
     End Sub
 End Class
 

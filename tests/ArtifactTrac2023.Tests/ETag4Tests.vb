@@ -8,7 +8,7 @@ Imports ReaderSimulator
 Public Class ETag4Tests
     Implements IDisposable
 
-    Private ReadOnly Socat As Process
+    Private ReadOnly Pty As PtyPair
     Private ReadOnly Line As FileStream
     Private ReadOnly Reader As New eTag4
     Private ReadOnly HostEnd As String = Path.Combine(TestEnvironment.Root, "etag4-host")
@@ -16,13 +16,7 @@ Public Class ETag4Tests
 
     Public Sub New()
         TestEnvironment.Prepare()
-        File.Delete(HostEnd)
-        File.Delete(TestEnd)
-        Socat = Process.Start(New ProcessStartInfo("socat", $"pty,raw,echo=0,link={HostEnd} pty,raw,echo=0,link={TestEnd}") With {.UseShellExecute = False})
-        For i As Integer = 1 To 50
-            If File.Exists(TestEnd) AndAlso File.Exists(HostEnd) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
+        Pty = New PtyPair(HostEnd, TestEnd)
         Line = New FileStream(TestEnd, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
         Reader.ConnectSerial(HostEnd)
         Assert.True(Reader.IsConnected)
@@ -31,8 +25,7 @@ Public Class ETag4Tests
     Public Sub Dispose() Implements IDisposable.Dispose
         Reader.Disconnect()
         Line.Dispose()
-        Process.Start("kill", Socat.Id.ToString).WaitForExit()
-        Socat.WaitForExit()
+        Pty.Dispose()
     End Sub
 
     ''' <summary>

@@ -26,7 +26,6 @@ Public Module Handheld
         Dim Unused = Reader
         Field.Take(Nothing)
         Dim Tag As SimulatedTag = Field.Put(Uid)
-        Array.Clear(Tag.Memory, 0, 0)
         For i As Integer = 0 To Tag.Memory.Length - 1
             Tag.Memory(i) = &HFF
         Next
