@@ -1488,13 +1488,13 @@ Partial Public Class eTag4
         End Function
 
         ''' <summary>
-        ''' Bytes are written without padding or separators, so 01 2A gives "12a".
+        ''' Two upper-case hex digits a byte, no separators, as the handheld reader reports a UID: 01 2A gives "012A".
         ''' </summary>
         Private Function UIDAsHexString() As String
             Dim str As String = ""
             Dim b As Byte
             For Each b In UID
-                str = str & b.ToString("x")
+                str = str & b.ToString("X2")
             Next
             Return str
         End Function
@@ -1567,7 +1567,7 @@ Partial Public Class eTag4
                 Dim str As String = ""
                 Dim b As Byte
                 For Each b In UID
-                    str = str & b.ToString("x")
+                    str = str & b.ToString("X2")
                 Next
                 Return str
             End Get

@@ -1,7 +1,5 @@
 Public Class DeskJobTests
     Private Const Uid As String = "E004015000A1B2C3"
-    ' The tag ID as frmPCMain shows and links it.
-    Private Const TagText As String = "e041500a1b2c3"
 
     <Fact>
     Public Sub TheDeskReaderShowsTheTagOnIt()
@@ -11,7 +9,7 @@ Public Class DeskJobTests
         Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
         Try
             Field.Put(Uid)
-            WaitUntil(Shown, Function() Shown.txtTagID.Text = TagText, "the tag ID")
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = Uid, "the tag ID")
             Field.Take(Uid)
             WaitUntil(Shown, Function() Shown.txtTagID.Text = "", "the tag ID to clear")
         Finally
@@ -55,14 +53,14 @@ Public Class DeskJobTests
         Using Desk As New DeskReader
         Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
         Try
-            WaitUntil(Shown, Function() Shown.txtTagID.Text = TagText, "the tag ID")
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = Uid, "the tag ID")
             Search(Shown, "1990.12")
             WaitUntil(Shown, Function() Shown.txtTitle.Text = "Sunset", "the artifact")
             Shown.Invoke(Sub() Shown.btnSaveData.PerformClick())
             WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Data successfully written to tag.", "the write")
 
             Assert.StartsWith("1990.12" & vbTab & "VAULT 3" & vbTab & Date.Today.ToString("MM/dd/yyyy") & vbTab & "Gallery" & vbTab & "Sunset" & vbTab & "J. Doe" & vbTab & "123" & vbTab, Handheld.TagText(Tag))
-            Assert.Equal("1990.12", DBManager.GetInstance.getXRefByRFID(TagText).Single.AccessionNumber)
+            Assert.Equal("1990.12", DBManager.GetInstance.getXRefByRFID(Uid).Single.AccessionNumber)
 
             ' A tag linked to one accession is refused for another.
             AddMovedArtifact("1990.13", "Dawn")
@@ -84,7 +82,7 @@ Public Class DeskJobTests
         Using Desk As New DeskReader
         Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
         Try
-            WaitUntil(Shown, Function() Shown.txtTagID.Text = TagText, "the tag ID")
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = Uid, "the tag ID")
             Shown.Invoke(Sub() Shown.btnReadTagData.PerformClick())
             WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Tag data read and displayed.", "the tag's data")
             Assert.Equal({"1990.12", "Sunset", "12345"}, CType(Shown.Invoke(Function() New String() {Shown.txtAccessionNumber.Text, Shown.txtTitle.Text, Shown.txtIdentity.Text}), String()))
@@ -116,7 +114,7 @@ Public Class DeskJobTests
                                Options.btnOK.PerformClick()
                            End Sub)
             Assert.Equal("COM7", Artifact_Trac_2023.My.Settings.COMPort)
-            WaitUntil(Shown, Function() Shown.lblReaderStatus.Text = "Scanning" AndAlso Shown.txtTagID.Text = TagText, "the reader on COM7")
+            WaitUntil(Shown, Function() Shown.lblReaderStatus.Text = "Scanning" AndAlso Shown.txtTagID.Text = Uid, "the reader on COM7")
         Finally
             Artifact_Trac_2023.My.Settings.COMPort = "COM4"
             CloseAll(Done)

@@ -78,7 +78,7 @@ Public Class ETag4Tests
 
         Assert.Equal("01090010830100", Request.Substring(0, 14))
         Assert.Equal(New Byte() {&HE0, &H4, &H1, &H50, &H0, &HA1, &HB2, &HC3}, Tags.Single.UID)
-        Assert.Equal("e041500a1b2c3", Tags.Single.ToString)
+        Assert.Equal("E004015000A1B2C3", Tags.Single.ToString)
     End Sub
 
     <Fact>
