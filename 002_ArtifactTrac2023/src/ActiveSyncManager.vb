@@ -25,10 +25,6 @@ Public Class ActiveSyncManager
     ''' DirectoryPath has no trailing separator, and the constant starts with one.
     ''' </summary>
     Friend Shared APP_INSTALL_DIR As String = My.Application.Info.DirectoryPath & MOBILE_FOLDER_PATH
-    ''' <summary>
-    ''' The local folder that the handheld's files are copied to and sent from.
-    ''' </summary>
-    Friend Shared dvpathHandheld As String = APP_INSTALL_DIR
 
     Public Delegate Sub ActiveSyncStateChangeDelegate(ByVal sender As ActiveSyncManager, ByVal State As ActiveSyncStates)
     Public Delegate Sub RAPIStateChangeDelegate(ByVal sender As ActiveSyncManager, ByVal State As RAPIStates)

@@ -33,7 +33,7 @@ Public Class frmSync
         Dim lOpenSucceed As Boolean = mDBManager.IsOpen
 
         ' Make sure the handheld folder exists before the sync manager is started.
-        If IO.Directory.Exists(ActiveSyncManager.dvpathHandheld) = False Then IO.Directory.CreateDirectory(ActiveSyncManager.dvpathHandheld)
+        If IO.Directory.Exists(ActiveSyncManager.APP_INSTALL_DIR) = False Then IO.Directory.CreateDirectory(ActiveSyncManager.APP_INSTALL_DIR)
 
         'Create the connection with rapi
         mAsyncMgr = ActiveSyncManager.GetInstance()
