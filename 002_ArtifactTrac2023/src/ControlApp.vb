@@ -10,7 +10,7 @@ Class ControlApp
     <STAThread()>
     Public Shared Sub Main(ByVal args As String())
         If My.Settings.SavedFilePath = "" Then
-            My.Settings.SavedFilePath = System.IO.Path.GetDirectoryName(My.Computer.FileSystem.SpecialDirectories.MyDocuments).ToLower.ToString & "\EXAMPLE\EXAMPLE.db"
+            My.Settings.SavedFilePath = System.IO.Path.GetDirectoryName(My.Computer.FileSystem.SpecialDirectories.MyDocuments).ToString & "\EXAMPLE\EXAMPLE.db"
             My.Settings.Save()
         End If
 

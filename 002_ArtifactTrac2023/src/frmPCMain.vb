@@ -148,6 +148,7 @@ Public Class frmPCMain
             If SelCtl.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Dim anArtifact As Artifact = SelCtl.SelectedArtifact
                 If anArtifact Is Nothing Then
+                    mRdrMgr.AutoScanning = True
                     Return
                 End If
                 If theArtifact Is Nothing Then
@@ -223,6 +224,8 @@ Public Class frmPCMain
             ' The tag ID text from ToString is the key for the link record here, in PreWriteCheck
             ' and in PostWriteCheck, so its format must stay stable.
             mRdrMgr.WriteTagData(theArtifact.CreateTagData(), theTag.UID, 25000)
+        Else
+            mRdrMgr.AutoScanning = True
         End If
     End Sub
     Private Sub ReaderInfoChanged(ByVal sender As eTag4Control) Handles mRdrMgr.ReaderInformationChange

@@ -330,7 +330,8 @@ Public Class frmReadTag
         Try
             tmrWorker.Enabled = False
 
-
+            ' Cleared so the next read reports the ID of the tag it finds.
+            mAsciiMgr.tagInfo = ""
             mAsciiMgr.ReadTagData()
 
         Catch ex As Exception

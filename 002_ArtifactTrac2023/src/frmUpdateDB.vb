@@ -102,8 +102,8 @@ Public Class frmUpdateDB
     End Sub
 
     Private Sub ProcessCurrentInventory(ByVal sFileName As String, ByVal sMoveType As FileRecordType, ByVal bDeleteOldTagXRefByAccession As Boolean)
-        ' mPath is Shared, so the appended backslash persists for every later instance. The check
-        ' keeps it from being added twice.
+        ' The folder is taken from the setting at each import, so a folder saved in Options is used.
+        mPath = My.Settings.SavedFilePath
         If Not mPath.EndsWith("\") Then mPath &= "\"
         ' Read current Inventory
         If System.IO.File.Exists(mPath & sFileName) Then

@@ -285,6 +285,8 @@ Public Class frmWriteTag
                             ' Set before the pause so any further read events are ignored by the
                             ' check on mbCancel.
                             mbCancel = True
+                            ' Painted before the pause, which holds the UI thread.
+                            Application.DoEvents()
                             Thread.Sleep(2000)
 
                             ' Close the form with good data
@@ -330,6 +332,7 @@ Public Class frmWriteTag
                         Else
                             lblStatus.Text = "Write failed! Retrying..."
                             lblStatus.BackColor = Color.Red
+                            Application.DoEvents()
                             Thread.Sleep(2000)
                             lblStatus.BackColor = Color.Transparent
                             mAsciiMgr.ReadTagData()

@@ -23,6 +23,7 @@ Public Class DeskJobTests
         TestEnvironment.Prepare()
         TestEnvironment.NewDatabase()
         AddMovedArtifact("1990.12", "Sunset")
+        Field.Take(Nothing)
         Dim Done As Task = Nothing
         Using Desk As New DeskReader
         Dim Shown As frmPCMain = Desk.OpenPCMain(Done)
@@ -31,12 +32,15 @@ Public Class DeskJobTests
             WaitUntil(Shown, Function() Shown.txtTitle.Text = "Sunset", "the artifact")
             Assert.Equal({"J. Doe", "VAULT 3", "Gallery", Date.Today.ToShortDateString}, CType(Shown.Invoke(Function() New String() {Shown.txtArtist.Text, Shown.txtLocation.Text, Shown.txtLocationArea.Text, Shown.txtLocationDate.Text}), String()))
 
-            ' An accession the database lacks lists nothing.
+            ' An accession the database lacks lists nothing; OK on the empty list, and the reader
+            ' goes on showing the tag put on it.
             Shown.BeginInvoke(New MethodInvoker(Sub() Search(Shown, "1999.99")))
             Dim Choice As frmSelection = WaitForForm(Of frmSelection)()
             Assert.Equal(0, CInt(Choice.Invoke(Function() Choice.lsvRecords.Items.Count)))
-            Choice.Invoke(Sub() Choice.btnCancel.PerformClick())
+            Choice.Invoke(Sub() Choice.btnOK.PerformClick())
             WaitUntil(Shown, Function() Shown.txtTitle.Text = "", "the fields to clear")
+            Field.Put(Uid)
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = Uid, "the tag ID")
         Finally
             CloseAll(Done)
         End Try
@@ -68,6 +72,11 @@ Public Class DeskJobTests
             WaitUntil(Shown, Function() Shown.txtTitle.Text = "Dawn", "the second artifact")
             Shown.Invoke(Sub() Shown.btnSaveData.PerformClick())
             Assert.Equal("RFID Tag already has data linked to.", CStr(Shown.Invoke(Function() Shown.ScanStatusLabel.Text)))
+            ' The reader scans again and shows the tag put on it.
+            WaitUntil(Shown, Function() Shown.lblReaderStatus.Text = "Scanning", "the desk reader to scan")
+            Field.Take(Nothing)
+            Field.Put("E004015000D4E5F6")
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = "E004015000D4E5F6", "the next tag's ID")
         Finally
             CloseAll(Done)
         End Try

@@ -44,8 +44,12 @@ Public Module Handheld
         Dim Deadline As Date = Date.Now.AddSeconds(Seconds)
         While Date.Now < Deadline
             If Done IsNot Nothing AndAlso Done.IsFaulted Then Throw Done.Exception.InnerException
-            Dim Found As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
-            If Found IsNot Nothing Then Return Found
+            ' The UI thread may open or close a form meanwhile; the list is then read again.
+            Try
+                Dim Found As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+                If Found IsNot Nothing Then Return Found
+            Catch ex As InvalidOperationException
+            End Try
             Threading.Thread.Sleep(50)
         End While
         Throw New TimeoutException("No " & GetType(T).Name & " was shown")

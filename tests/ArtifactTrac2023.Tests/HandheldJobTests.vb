@@ -20,6 +20,11 @@ Public Class HandheldJobTests
             Dim Labels As String() = CType(Shown.Invoke(Function() New String() {Shown.lblTagId.Text, Shown.lblAccession.Text, Shown.lblTitle.Text, Shown.lblArtist.Text,
                                                                                  Shown.lblLocation.Text, Shown.lblLocationDate.Text, Shown.lblLocationArea.Text, Shown.lblMovedBy.Text}), String())
             Assert.Equal({Uid, "1990.12", "Sunset", "J. Doe", "VAULT 3", New Date(2024, 1, 15).ToShortDateString, "Gallery", "12345"}, Labels)
+
+            ' The next tag put on the reader shows under its own ID.
+            PutTag("E004015000D4E5F6", Sunset.Replace("1990.12", "1990.13"))
+            WaitUntil(Shown, Function() Shown.lblAccession.Text = "1990.13", "the second tag's data")
+            Assert.Equal("E004015000D4E5F6", CStr(Shown.Invoke(Function() Shown.lblTagId.Text)))
             Close(Shown)
             Assert.True(Done.Wait(10000))
         Finally

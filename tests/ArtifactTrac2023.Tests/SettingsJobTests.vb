@@ -11,6 +11,7 @@ Public Class SettingsJobTests
         TestEnvironment.Prepare()
         TestEnvironment.NewDatabase()
         TestEnvironment.AddArtifact("1990.12", "Sunset", "J. Doe")
+        TestEnvironment.AddArtifact("1990.13", "Dawn", "A. Poe")
         Dim SavedPath As String = Artifact_Trac_2023.My.Settings.SavedFilePath
         Dim Record As String = "1990.12|SHELF-9|LIBRARY|54321|" & Uid & "|SUNSET|J. DOE|"
         File.WriteAllText(Path.Combine(SavedPath, "Movements_01012024.txt"), Record & vbCrLf)
@@ -38,12 +39,27 @@ Public Class SettingsJobTests
             Dim Display As frmMoveItemDisplay = WaitForForm(Of frmMoveItemDisplay)()
             Assert.Equal(Record & vbCrLf, CStr(Display.Invoke(Function() Display.txtData.Text)))
             Display.Invoke(Sub() Display.btnClose.PerformClick())
-            Shown.BeginInvoke(New MethodInvoker(AddressOf Shown.btnResendMoveData.PerformClick))
-            Dim Update As frmUpdateDB = WaitForForm(Of frmUpdateDB)()
-            WaitUntil(Update, Function() Update.lsvItems.Items.Count = 1, "the resent record")
-            Update.Invoke(Sub() Update.Close())
-            DBManager.GetInstance.OpenDatabase()
+            Dim Resend = Sub()
+                             Shown.BeginInvoke(New MethodInvoker(AddressOf Shown.btnResendMoveData.PerformClick))
+                             Dim Update As frmUpdateDB = WaitForForm(Of frmUpdateDB)()
+                             WaitUntil(Update, Function() Update.lsvItems.Items.Count = 1, "the resent record")
+                             Update.Invoke(Sub() Update.Close())
+                             ' Options takes clicks again once the dialog's loop has ended.
+                             WaitUntil(Shown, Function() Shown.btnTestFilePath.CanSelect, "the Options dialog")
+                             DBManager.GetInstance.OpenDatabase()
+                         End Sub
+            Resend()
             Assert.Equal("SHELF-9", DBManager.GetInstance.getArtifactInfo("1990.12").Single.Location)
+
+            ' After Save Settings moves the folder, the resend reads the file of that name there.
+            Dim Moved As String = Path.Combine(SavedPath, "moved")
+            Directory.CreateDirectory(Moved)
+            File.WriteAllText(Path.Combine(Moved, "Movements_01012024.txt"), "1990.13|SHELF-9|LIBRARY|54321|E004015000D4E5F6|DAWN|A. POE|" & vbCrLf)
+            Shown.Invoke(Sub() Shown.txtSavedFilePath.Text = Moved)
+            Shown.BeginInvoke(New MethodInvoker(AddressOf Shown.btnTestFilePath.PerformClick))
+            Answer("File Path Test", DialogResult.OK)
+            Resend()
+            Assert.Equal("SHELF-9", DBManager.GetInstance.getArtifactInfo("1990.13").Single.Location)
 
             ' An untested connection string is questioned on OK; Test Connection tries it.
             Shown.Invoke(Sub()
@@ -62,6 +78,7 @@ Public Class SettingsJobTests
         Finally
             CloseAll(Done)
             Artifact_Trac_2023.My.Settings.DBConnectionString32 = "DSN=CollectionDB32;UID=Admin;Pwd="
+            Artifact_Trac_2023.My.Settings.SavedFilePath = SavedPath
         End Try
     End Sub
 

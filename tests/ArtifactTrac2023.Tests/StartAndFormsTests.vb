@@ -34,7 +34,9 @@ Public Class StartAndFormsTests
         Dim Seen As List(Of String) = RunProgram("-DEBUG")
         Assert.True(Seen.IndexOf("frmSplash") >= 0 AndAlso Seen.IndexOf("frmSplash") < Seen.IndexOf("frmMain"), String.Join(",", Seen))
         Assert.True(Artifact_Trac_2023.My.Settings.LogDebug)
-        Dim Log As String = IO.Path.Combine(ControlApp.LogDirectory, "logifyNET - DEFAULT.txt", "Debug_" & Date.Now.ToString("yyyyMMdd") & ".log")
+        ' The log is in the saved-file folder. ControlApp is not named here: Mono may set up its
+        ' Shared fields when it compiles this method, before Prepare has set the folder.
+        Dim Log As String = IO.Path.Combine(Artifact_Trac_2023.My.Settings.SavedFilePath, "logifyNET - DEFAULT.txt", "Debug_" & Date.Now.ToString("yyyyMMdd") & ".log")
         Assert.Contains("Created Main Form", IO.File.ReadAllText(Log))
         Artifact_Trac_2023.My.Settings.LogDebug = False
     End Sub
