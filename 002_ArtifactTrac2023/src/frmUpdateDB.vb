@@ -8,7 +8,6 @@ Public Class frmUpdateDB
     Private mbCurrentLocationUpdatesDB As Boolean
     Private mDB As DBManager
     Private mbFailedRecordLogged As Boolean = False
-    Friend Shared mPath As String = My.Settings.SavedFilePath
     Private Const constRfidLength As Integer = 16
     ''' <summary>
     ''' The counters are never reset, so the totals cover everything this form instance has
@@ -103,7 +102,7 @@ Public Class frmUpdateDB
 
     Private Sub ProcessCurrentInventory(ByVal sFileName As String, ByVal sMoveType As FileRecordType, ByVal bDeleteOldTagXRefByAccession As Boolean)
         ' The folder is taken from the setting at each import, so a folder saved in Options is used.
-        mPath = My.Settings.SavedFilePath
+        Dim mPath As String = My.Settings.SavedFilePath
         If Not mPath.EndsWith("\") Then mPath &= "\"
         ' Read current Inventory
         If System.IO.File.Exists(mPath & sFileName) Then
