@@ -375,7 +375,7 @@ Partial Class frmPCMain
         Me.ScanStatusLabel.ForeColor = System.Drawing.Color.Red
         Me.ScanStatusLabel.Location = New System.Drawing.Point(3, 403)
         Me.ScanStatusLabel.Name = "ScanStatusLabel"
-        Me.ScanStatusLabel.Size = New System.Drawing.Size(788, 39)
+        Me.ScanStatusLabel.Size = New System.Drawing.Size(788, 44)
         Me.ScanStatusLabel.TabIndex = 27
         Me.ScanStatusLabel.Text = "_"
         Me.ScanStatusLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
