@@ -110,14 +110,14 @@ namespace ObleMex.Rfid.SimpleProtocol
         }
 
         /// <summary>
-        /// Detects a Result flag by name at index 1; a list with only ErrorCode and Result has
-        /// Count 2, so it fails this test.
+        /// Detects a Result flag by name at index 1, including a list with only ErrorCode and
+        /// Result.
         /// </summary>
         private bool IsSimpleResponseResult
         {
             get
             {
-                return Parameters.Count > 2 && Parameters[1].Name == "Result";
+                return Parameters.Count > 1 && Parameters[1].Name == "Result";
             }
         }
 

@@ -30,12 +30,12 @@ namespace ObleMex.Rfid.SimpleProtocol
         }
 
         /// <summary>
-        /// Inverse of the Lf mapping: 66 gives 1 &lt;&lt; 2 = flag 4; codes above 96 return null.
+        /// Inverse of the Lf mapping: 66 gives 1 &lt;&lt; 2 = flag 4; codes outside 64 to 95 return null.
         /// </summary>
         public static TransponderTypeLf? ToTransponderTypeLf(this TransponderType transponder)
         {
             var t = (int)transponder;
-            if (t > 96)
+            if (t < 64 || t > 95)
             {
                 return null;
             }

@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using ObleMex.Rfid.AsciiProtocol;
@@ -70,6 +71,10 @@ namespace ObleMexRfidSimpleProtocol.Tests
             Assert.Equal((TransponderType)0x80, search.Response.TagType);
             Assert.Equal(64, search.Response.IdBitCount);
             Assert.Equal("E004015000A1B2C3", search.Response.Id);
+
+            // Only codes 64 to 95 are Lf types.
+            Assert.Null(TransponderHfLf.FromIdentifier("60E004", true, DateTime.Now).StyleLf);
+            Assert.Null(TransponderHfLf.FromIdentifier("20E004", true, DateTime.Now).StyleLf);
         }
 
         [Fact]
@@ -90,6 +95,12 @@ namespace ObleMexRfidSimpleProtocol.Tests
             Reply(command.Responder, "<0000");
             Assert.Equal(SimpleError.None, command.Response.ErrorCode);
             Assert.False(command.Response.IsSuccessful);
+
+            // A missing reply clears a Result that stands alone after ErrorCode.
+            var result = new SimpleResponseResult { FullResponse = "<0001" };
+            Assert.True(result.IsSuccessful);
+            result.FullResponse = null;
+            Assert.False(result.Result);
 
             // Building the line again clears the last reply.
             command.CommandLine();

@@ -90,7 +90,7 @@ namespace ObleMex.Rfid.SimpleProtocol.Parameters
         {
             // Writes the length as two hex digits, so "AB" gives "024142" and null or empty gives
             // "00".
-            commandLine.AppendFormat("{0:X2}", Value?.Length ?? 0);
+            commandLine.AppendFormat("{0:X2}", Encoding.UTF8.GetByteCount(Value ?? string.Empty));
             if (!string.IsNullOrEmpty(value))
             {
                 var bytes = Encoding.UTF8.GetBytes(Value);
