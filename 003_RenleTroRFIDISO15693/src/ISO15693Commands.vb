@@ -260,8 +260,7 @@ Public Module Functions
                 Return "Reserved for future use " & CType(CmdCode, Byte)
             Case &HA0 To &HDF
                 Return "Custom " & CType(CmdCode, Byte)
-            ' This case covers E0 only. E1 to FF fall through to "Unknown".
-            Case &HE0
+            Case &HE0 To &HFF
                 Return "Proprietary " & CType(CmdCode, Byte)
             Case Else
                 Return "Unknown " & CType(CmdCode, Byte)
