@@ -146,7 +146,9 @@ Public Class AsciiControl
 			ChangeStatus(ReaderTask.Errored)
 			Console.Out.WriteLine(ex)
 			' Setup errors, including the exception from ChangeSwitchStateReporting, end up here.
+			' A port that setup connected is released, as Stop disconnects only a running reader.
 			' Stop is called only when an abort was requested.
+			If mIsRunning = False AndAlso commander IsNot Nothing AndAlso commander.Transport IsNot Nothing Then Disconnect()
 			If abortSignal = True Then
 				[Stop]()
 			End If
@@ -566,14 +568,14 @@ Public Class AsciiControl
 
 			End If
 
-			' Success is raised whenever the loops end. An exception on this thread is only
-			' logged, and RFIDTagDataWrite(False) comes only from WriteTagData when the thread
-			' cannot start.
+			' Success is raised whenever the loops end. An exception on this thread is logged and
+			' reported as a failed write.
 			ChangeStatus(ReaderTask.Stopped)
 			RaiseEvent RFIDTagDataWrite(Me, True)
 
 		Catch ex As Exception
 			Console.Out.WriteLine(ex)
+			RaiseEvent RFIDTagDataWrite(Me, False)
 		End Try
 
 	End Sub

@@ -1,8 +1,7 @@
 Class ControlApp
     Inherits Global.Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
     ''' <summary>
-    ''' Read when the class is first used, before Main sets a default, so a path set later in this
-    ''' run does not move the log.
+    ''' Read when the class is first used; Main reads it again when it gives the path its default.
     ''' </summary>
     Public Shared LogDirectory As String = My.Settings.SavedFilePath
     Private Shared LogFile As String = LogDirectory & "\logifyNET - DEFAULT.txt"
@@ -12,6 +11,8 @@ Class ControlApp
         If My.Settings.SavedFilePath = "" Then
             My.Settings.SavedFilePath = System.IO.Path.GetDirectoryName(My.Computer.FileSystem.SpecialDirectories.MyDocuments).ToString & "\EXAMPLE\EXAMPLE.db"
             My.Settings.Save()
+            LogDirectory = My.Settings.SavedFilePath
+            LogFile = LogDirectory & "\logifyNET - DEFAULT.txt"
         End If
 
         ' Written only if logging was already on from saved settings; the command-line switch is
@@ -124,7 +125,7 @@ Class ControlApp
         Static LogDetails As String = ""
         ' Format is a composite format string, so literal braces in a message must be doubled.
         Dim pSTR As String = String.Format(Format, params)
-        If pSTR.EndsWith("...") Then LogDetails = LogDetails.Substring(0, LogDetails.Length - 1)
+        If pSTR.EndsWith("...") AndAlso LogDetails <> "" Then LogDetails = LogDetails.Substring(0, LogDetails.Length - 1)
         logifyNET(LogFile, "Debug", DateTime.Now, LogDetails & pSTR)
         If pSTR.EndsWith("...") Then LogDetails &= "_"
     End Sub

@@ -269,14 +269,14 @@ Public Class DBManager
                     result = New Artifact
                     result.AccessionNumber = DbTrim(pResult(0).ToString.Trim(TrimChars))
                     result.RFID = DbTrim(pResult(1).ToString.Trim(TrimChars))
-                    result.Location = DbTrim(pResult(1).ToString.Trim(TrimChars))
-                    If Not pResult.IsDBNull(2) Then
-                        result.LocationDate = pResult(2)
+                    result.Location = DbTrim(pResult(2).ToString.Trim(TrimChars))
+                    If Not pResult.IsDBNull(3) Then
+                        result.LocationDate = pResult(3)
                     End If
-                    result.LocationArea = DbTrim(pResult(3).ToString.Trim(TrimChars))
-                    result.Title = DbTrim(pResult(4).ToString.Trim(TrimChars))
-                    result.Artist = DbTrim(pResult(5).ToString.Trim(TrimChars))
-                    result.Identity = DbTrim(pResult(6).ToString.Trim(TrimChars))
+                    result.LocationArea = DbTrim(pResult(4).ToString.Trim(TrimChars))
+                    result.Title = DbTrim(pResult(5).ToString.Trim(TrimChars))
+                    result.Artist = DbTrim(pResult(6).ToString.Trim(TrimChars))
+                    result.Identity = DbTrim(pResult(7).ToString.Trim(TrimChars))
 
                 End While
 
@@ -624,7 +624,9 @@ Public Class DBManager
             ' get a writer
             If Data = "" And FileName.Contains("Activity_") And saveFile = "" Then
                 Data = "Activiy Log:"
-            ElseIf FileName.Contains("Inventory_") Then
+            ElseIf Data Is Nothing And FileName.Contains("Inventory_") Then
+                ' Only a save with no text at all takes the text read last; an empty string
+                ' empties the file.
                 Data = saveFile
             End If
             System.IO.File.WriteAllText(path & FileName, Data)

@@ -558,7 +558,7 @@ Public Class HFLF
                 ' flag by LastStatusMessage.
                 lastStatus = errorEvent.RxPkt.Data(0)
 
-            Case WaitHandle.WaitTimeout
+            Case 0
                 ret = True
                 lastStatus = 0
 
@@ -597,7 +597,7 @@ Public Class HFLF
                 ' processed a reply but unsuccessful
                 Exit Select
 
-            Case WaitHandle.WaitTimeout
+            Case 0
                 ret = True
                 lastStatus = 0
 
@@ -649,7 +649,7 @@ Public Class HFLF
                 ' processed a reply but unsuccessful
                 Exit Select
 
-            Case WaitHandle.WaitTimeout
+            Case 0
                 ret = True
                 lastStatus = 0
 
@@ -719,7 +719,7 @@ Public Class HFLF
                 ' processed a reply but unsuccessful
                 Exit Select
 
-            Case WaitHandle.WaitTimeout
+            Case 0
                 ret = True
                 lastStatus = 0
 
@@ -778,8 +778,9 @@ Public Class HFLF
                 ' processed a reply but unsuccessful
                 Exit Select
 
-            Case WaitHandle.WaitTimeout
-                ret = (lastStatus = 0)
+            Case 0
+                ret = True
+                lastStatus = 0
 
             Case Else
                 lastStatus = -2
@@ -828,7 +829,8 @@ Public Class HFLF
                 ' processed a reply but unsuccessful
                 Exit Select
 
-            Case WaitHandle.WaitTimeout
+            Case 0
+                ISOTag = ISOTagInformation.TryParse(tagInfoEvent.RxPkt.Data)
                 ret = (ISOTag IsNot Nothing)
                 lastStatus = 0
 
@@ -843,10 +845,8 @@ Public Class HFLF
         Disconnect()
         Using manager As New Rfid.AsciiProtocol.Extensions.ReaderConnectionManager()
             Dim readers As List(Of Rfid.AsciiProtocol.Extensions.INamedReader) = (Await manager.ListAvailableReadersAsync()).ToList()
-            ' If no display name contains the port, index 1 is used. A list with fewer than two
-            ' entries then throws ArgumentOutOfRangeException, which propagates because it is
-            ' outside the Try blocks.
-            Dim readerIndex As Integer = 1
+            ' If no display name contains the port, the test ends with False.
+            Dim readerIndex As Integer = -1
             comPortName = ComPort
             For idx As Integer = 0 To readers.Count - 1
                 If readers(idx).DisplayName.Contains("" & comPortName & "") Then
@@ -854,6 +854,7 @@ Public Class HFLF
                     Exit For
                 End If
             Next
+            If readerIndex < 0 Then Return False
             WriteLine(String.Format("", readers(readerIndex).DisplayName))
 
             ' Connect failures are swallowed, and the code below still runs against whatever
@@ -870,9 +871,10 @@ Public Class HFLF
             Try
                 Using transport As Rfid.AsciiProtocol.IAsciiSerialTransport = manager.ConnectionTransport
                     Using commander As New Rfid.AsciiProtocol.AsciiCommander()
-                        ' This replaces the constructor's instance, so OnBarcodeReceived is not
-                        ' attached to this one.
+                        ' This replaces the constructor's instance, so OnBarcodeReceived is
+                        ' attached to this one too.
                         barcodeCmd = New Rfid.AsciiProtocol.Commands.BarcodeCommand()
+                        AddHandler barcodeCmd.BarcodeReceived, AddressOf OnBarcodeReceived
                         RaiseEvent BarcodeReceived()
                         inventoryCmd = New Rfid.AsciiProtocol.Commands.InventoryTranspondersCommand()
                         ReportTransponders("", inventoryCmd)
@@ -900,8 +902,9 @@ Public Class HFLF
 
     ' IDisposable
     Protected Overridable Sub Dispose(disposing As Boolean)
-        ' Nothing is released here, and the serial connection is left as it was.
+        ' The serial connection is closed when the object is disposed.
         If Not Me.disposedValue Then
+            If disposing Then Disconnect()
         End If
         Me.disposedValue = True
     End Sub

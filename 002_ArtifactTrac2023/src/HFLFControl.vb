@@ -167,7 +167,7 @@ Public Class HFLFControl
 
     Public ReadOnly Property CurrentTask As ReaderTask
         Get
-            Return mCurrentTask.Task
+            Return mCurrentReaderTask
         End Get
     End Property
 
@@ -176,7 +176,9 @@ Public Class HFLFControl
             Return mAutoScanning
         End Get
         Set(value As Boolean)
-
+            mAutoScanning = value
+            ' Before Start there is no pause event yet; Start creates it set when scanning is on.
+            If mPauseEvent Is Nothing Then Return
             ' WaitOne(0) tests the pause event without blocking. The signalled pause event, not
             ' mAutoScanning, keeps ReaderLoop scanning.
             If mPauseEvent.WaitOne(0, False) Then
@@ -217,13 +219,15 @@ Public Class HFLFControl
 
     Public Sub Start(StartTask As ThreadTask)
         ' A running instance ignores the call. Each start creates a new reader and new wait
-        ' handles, while mQueue is kept across restarts.
+        ' handles, while mQueue is kept across restarts. A thread that Stop left running ends
+        ' first.
         If mIsRunning = True Then Return
+        If mReaderThread IsNot Nothing Then mReaderThread.Join()
         mRFIDReader = New HFLF
         If mQueue Is Nothing Then mQueue = New Queue(Of ThreadTask)
         mQueue.Enqueue(StartTask)
         mStopEvent = New ManualResetEvent(False)
-        mPauseEvent = New ManualResetEvent(False)
+        mPauseEvent = New ManualResetEvent(mAutoScanning)
         mReadTagData = New AutoResetEvent(False)
         mWriteTagData = New AutoResetEvent(False)
         mStopped = False
@@ -288,6 +292,18 @@ Public Class HFLFControl
             ConnectReader()
 
             While True
+                ' Tasks handed to Start or StartTask run in turn, through the same events.
+                While mQueue.Count > 0
+                    Dim Queued As ThreadTask = mQueue.Dequeue()
+                    Select Case Queued.Task
+                        Case ReaderTask.AutoScanning
+                            AutoScanning = True
+                        Case ReaderTask.ReadTagData
+                            ReadTagData(Queued.UID, Queued.TimeOut)
+                        Case ReaderTask.WriteTagData
+                            WriteTagData(Queued.DataToWrite, Queued.UID, Queued.TimeOut)
+                    End Select
+                End While
                 ' WaitAny returns the lowest signalled index, so stop wins over scanning, and
                 ' scanning over read and write. While the pause event stays set, index 1 wins
                 ' every time, so read and write requests wait until auto scanning is switched off.
@@ -358,8 +374,9 @@ Public Class HFLFControl
 
 
         Catch ex As Exception
-
-
+            ' The port is released and Start may run again.
+            mIsRunning = False
+            If mRFIDReader IsNot Nothing AndAlso mRFIDReader.IsConnected Then mRFIDReader.Disconnect()
         End Try
 
 
@@ -475,7 +492,7 @@ Public Class HFLFControl
         Dim WaitTill As DateTime
         Dim CurrentWriteIndex As Integer = 0
         Dim StartBlock As Byte = 0
-        Dim MaxBlocks As Byte = 1
+        Dim MaxBlocks As Integer = 1
         Dim BlocksToAdd As Byte = 20
         Dim TotalBlocksRequired As Byte = 0
         Dim TagDetected As Boolean = False
@@ -506,8 +523,6 @@ Public Class HFLFControl
             BlocksToAdd = TotalBlocksRequired
         End If
 
-        ' The product is assigned to a Byte, so BlocksToAdd above 63 (for example a
-        ' MaxBlocksToWrite of 64 gives 256) throws here.
         MaxBlocks = BlocksToAdd * 4
 
         Dim DataToWrite(MaxBlocks - 1) As Byte

@@ -583,7 +583,7 @@ Public Class OptionsDialog
             Next
         End If
 
-        If lstRFIDStatus.Items.Count = 0 Then
+        If lstRFIDStatus.FindString("Connecting to RFID Reader") = ListBox.NoMatches Then
             lstRFIDStatus.Items.Add("No RFID Device Seen.")
         End If
 

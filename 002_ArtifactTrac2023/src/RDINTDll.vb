@@ -143,7 +143,7 @@ Public Class RDINTDll
         ''' ByRef pu32Baudrate is passed as a pointer so the library can write a value back into the
         ''' caller's variable.
         ''' </summary>
-        <Runtime.InteropServices.DllImport("RDINT.dll", EntryPoint:="RDINTsys_OpenReaderW")> _
+        <Runtime.InteropServices.DllImport("RDINT.dll", EntryPoint:="RDINTsys_OpenReaderW", CharSet:=Runtime.InteropServices.CharSet.Unicode)> _
         Public Shared Function RDINTsys_OpenReader(ByVal u8COMPort As Byte, ByVal u32Baudrate As Integer, ByVal strAccessCode As String, ByVal u1SecurityMode As Byte, ByVal u32OpenDelayMs As Integer, ByRef pu32Baudrate As Integer) As RDINT_RESULT
         End Function
 

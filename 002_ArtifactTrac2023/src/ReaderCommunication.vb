@@ -70,7 +70,7 @@ Public Class EthernetConnection
 
     Public Overrides Function Send(buffer() As Byte, Size As Integer) As Boolean
         Dim result As Boolean = False
-        If (ClientSocket.Send(buffer, buffer.Length, Net.Sockets.SocketFlags.None) = buffer.Length) Then
+        If (ClientSocket.Send(buffer, Size, Net.Sockets.SocketFlags.None) = Size) Then
             result = True
         Else
             result = False

@@ -346,7 +346,7 @@ Public Class S002Control
                         iState += 1
                     Case 10
                         TagDataBytes = New Byte(255) {}
-                        Array.Copy(DataArray, 0, TagDataBytes, 0, 255)
+                        Array.Copy(DataArray, 0, TagDataBytes, 0, 256)
 
                         TagReadAttempts = miTagReadAttempts
 
@@ -420,8 +420,8 @@ Public Class S002Control
             While c < 64 And iThreesFound < 7
                 i = 0
                 While i <= 3
-                    If Mid(TagDataString, i + 1, 1) = Chr(3) Then
-                        'The three desginates the end of the string
+                    If Mid(TagDataString, i + 1, 1) = Chr(3) OrElse Mid(TagDataString, i + 1, 1) = "" Then
+                        'The three desginates the end of the string, and past it only threes are written
                         iThreesFound += 1
                         iRFID(i) = 3
                     Else

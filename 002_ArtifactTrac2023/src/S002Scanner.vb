@@ -856,7 +856,7 @@ Public Class S002Scanner
                 m_ComPortHandle = CreateFileW(DeviceName, (GENERIC_READ + GENERIC_WRITE), 0, 0, OPEN_EXISTING, 0, 0)
                 If (m_ComPortHandle = -1) Then
                     m_ErrorCode = Marshal.GetLastWin32Error()
-                    Return (m_ErrorCode <> 0)
+                    Return False
                 End If
 
                 EscapeCommFunction(m_ComPortHandle, CLRIR)
@@ -870,7 +870,7 @@ Public Class S002Scanner
                 If (SetCommState(m_ComPortHandle, DCBData) = 0) Then
                     MessageBox.Show("Error setting up Serial Port", "HH Draw", MessageBoxButtons.OKCancel, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                     m_ErrorCode = Marshal.GetLastWin32Error()
-                    Return (m_ErrorCode <> 0)
+                    Return False
                 End If
 
                 ' Each write may take up to 10 ms per byte plus 1000 ms; a 14-byte frame allows
@@ -885,7 +885,7 @@ Public Class S002Scanner
                 If (SetCommTimeouts(m_ComPortHandle, Timeouts) = 0) Then
                     MessageBox.Show("Error setting Timeouts - Please Try Again", "HH Draw", MessageBoxButtons.OKCancel, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                     m_ErrorCode = Marshal.GetLastWin32Error()
-                    Return (m_ErrorCode <> 0)
+                    Return False
                 End If
 
                 ' Clears anything the device sent before the settings took effect. The first
@@ -1319,7 +1319,7 @@ Public Class S002Scanner
     End Function
 
     ''' <summary>
-    ''' Two steps in order: present C240Key as password 0, then write DefKeyByte with address 0x01.
+    ''' Two steps in order: present C240Key as password 0, then write DefKeyByte with address 0x09.
     ''' The second command is sent only if the first was not refused, and a refusal of the second
     ''' sets 251 (Protection Set Error).
     ''' </summary>
@@ -1352,7 +1352,7 @@ Public Class S002Scanner
         ' Now let's reset the keybyte
         TxData(0) = &H3
         TxData(1) = &H9
-        TxData(2) = &H1
+        TxData(2) = &H9
 
         Array.Copy(DefKeyByte, 0, TxData, 3, DefKeyByte.Length)
 
@@ -1417,7 +1417,7 @@ Public Class S002Scanner
             ' A start in mid-block is read page by page to the end of that block, and whole blocks
             ' follow. A start on a block boundary goes straight to whole-block reads.
             If StartSection <> 0 Then
-                For TByte = StartSection To 4
+                For TByte = StartSection To 3
                     TxData(0) = &H1
                     TxData(1) = &H2
                     TxData(2) = (StartBlock << 4) + TByte
@@ -1520,7 +1520,7 @@ Public Class S002Scanner
             For TSec = StartBlock To 8
                 If Done Then Exit For
 
-                For TByte = StartSection To 4
+                For TByte = StartSection To 3
                     Array.Copy(BlockData, SentBytes, TxBuffer, 0, 8)
 
                     TxData(0) = &H3
@@ -1534,8 +1534,8 @@ Public Class S002Scanner
                     If InterpretResponse(TxData, RxData) Then
                         SentBytes += 8
 
-                        ' Writing also stops after 216 bytes, whatever BytesToWrite says.
-                        If SentBytes >= 216 Or SentBytes >= BytesToWrite Then
+                        ' Writing also stops after 224 bytes, whatever BytesToWrite says.
+                        If SentBytes >= 224 Or SentBytes >= BytesToWrite Then
                             Done = True
 
                             Exit For
@@ -1722,9 +1722,10 @@ Public Class S002Scanner
                     Return False
                 Else
                     ' Recheck the tag status
-                    ReDim TxData(1)
+                    ReDim TxData(2)
                     TxData(0) = &H1C
-                    TxData(1) = &HC
+                    TxData(1) = &H1
+                    TxData(2) = &HC
 
                     If InterpretResponse(TxData, RxData) Then
                         ' The status check must echo 0x1C in the same way.
@@ -2167,7 +2168,7 @@ Public Class S002Scanner
             End If
         Next
 
-        Return True
+        Return (m_ErrorCode = 0)
     End Function
 
     ''' <summary>
@@ -2350,14 +2351,14 @@ Public Class S002Scanner
 
                     Return True
                 Else
-                    If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+                    If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                         m_ErrorCode = RxData(0)
                     End If
 
                     Return False
                 End If
             Else
-                If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+                If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                     m_ErrorCode = RxData(0)
                 End If
 
@@ -2401,14 +2402,14 @@ Public Class S002Scanner
 
                 Return True
             Else
-                If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+                If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                     m_ErrorCode = RxData(0)
                 End If
 
                 Return False
             End If
         Else
-            If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+            If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                 m_ErrorCode = RxData(0)
             End If
 
@@ -2445,14 +2446,14 @@ Public Class S002Scanner
 
                     Return True
                 Else
-                    If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+                    If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                         m_ErrorCode = RxData(0)
                     End If
 
                     Return False
                 End If
             Else
-                If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+                If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                     m_ErrorCode = RxData(0)
                 End If
 
@@ -2492,14 +2493,14 @@ Public Class S002Scanner
 
                 Return True
             Else
-                If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+                If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                     m_ErrorCode = RxData(0)
                 End If
 
                 Return False
             End If
         Else
-            If RxData(0) <> 0 OrElse RxData(1) <> 0 Then
+            If RxData(0) <> 0 OrElse (RxData.Length > 1 AndAlso RxData(1) <> 0) Then
                 m_ErrorCode = RxData(0)
             End If
 
@@ -2756,9 +2757,9 @@ Public Class S002Scanner
         ElseIf Not ISOGetSystemInfo(ISO_Types) Then
             Return False
         ElseIf StartBlock > (ISO_Types.NumBlock - 1) Then
-            Return True
+            Return False
         ElseIf BytesToWrite > ((ISO_Types.NumBlock - StartBlock) * ISO_Types.BlockLen) Then
-            Return True
+            Return False
         Else
             ReDim Preserve BlockData(BytesToWrite - 1)
 
@@ -2801,9 +2802,9 @@ Public Class S002Scanner
         ElseIf Not ISOGetSystemInfo(ISO_Types) Then
             Return False
         ElseIf StartBlock > (ISO_Types.NumBlock - 1) Then
-            Return True
+            Return False
         ElseIf BytesToWrite > ((ISO_Types.NumBlock - StartBlock) * ISO_Types.BlockLen) Then
-            Return True
+            Return False
         Else
             ReDim Preserve BlockData(BytesToWrite - 1)
 

@@ -467,7 +467,7 @@ Public Class UnitechRFIDControl
             If FullTagLength <> 0 Then
                 Dim appendstring As Integer = 4 - FullTagLength
                 For i2 = 1 To appendstring
-                    FullTagDataString = FullTagDataString + vbNullChar
+                    FullTagDataString = FullTagDataString + ChrW(3)
                 Next
             End If
             ' The 3 character ends the data. GetTagDataBlock counts these bytes when reading the
@@ -479,8 +479,9 @@ Public Class UnitechRFIDControl
             Do While bytone < 64 And nullcnt < 7
                 i2 = 0
                 Do While i2 <= 3
-                    ' Every 3 character counts toward the seven markers.
-                    If Mid(FullTagDataString, i2 + 1, 1) = ChrW(3) Then
+                    ' Every 3 character counts toward the seven markers, and past the end of the
+                    ' string only 3s are written.
+                    If Mid(FullTagDataString, i2 + 1, 1) = ChrW(3) OrElse Mid(FullTagDataString, i2 + 1, 1) = "" Then
                         nullcnt = nullcnt + 1
                         databyt(i2) = 3
                     Else

@@ -13,7 +13,7 @@ Public Class UnitechRFIDReader
         ''' The managed name differs from the export, which carries a W suffix. pu32Baudrate is
         ''' ByRef so that the library can write a baud rate back to the caller.
         ''' </summary>
-        <Runtime.InteropServices.DllImport("RDINT.dll", EntryPoint:="RDINTsys_OpenReaderW")> _
+        <Runtime.InteropServices.DllImport("RDINT.dll", EntryPoint:="RDINTsys_OpenReaderW", CharSet:=Runtime.InteropServices.CharSet.Unicode)> _
         Public Shared Function RDINTsys_OpenReader(ByVal u8COMPort As Byte, ByVal u32Baudrate As Integer, _
                                               ByVal strAccessCode As String, ByVal u1SecurityMode As Byte, _
                                               ByVal u32OpenDelayMs As Integer, _

@@ -115,7 +115,8 @@ Module Utilities
             Try
                 fh = New StreamWriter(My.Settings.SavedFilePath & "\" & filename, True)
                 fh.WriteLine(rowtext)
-            Catch
+            Catch ex As Exception
+                MsgBox("Unable to save file: " & My.Settings.SavedFilePath & "\" & filename & vbNewLine & ex.Message, , "Saving Scan:")
             End Try
             Try
                 fh.Close()

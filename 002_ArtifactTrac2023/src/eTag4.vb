@@ -403,8 +403,8 @@ Partial Public Class eTag4
 
                 Case CMD.SetReaderMode
 
-                    readerModeEvent.RxPkt = New RxPacket(pkt)
-                    readerModeEvent.evt.Set()
+                    setupEvent.RxPkt = New RxPacket(pkt)
+                    setupEvent.evt.Set()
 
                 Case CMD.ActivateLED
 
@@ -809,11 +809,11 @@ Partial Public Class eTag4
     ''' Turns the reader RF on or off, or sets the Wiegand mode.
     ''' </remarks>
     Public Function SetReaderMode(ByVal Mode1 As ReaderMode1, ByVal Mode2 As ReaderWiegandMode2, Optional ByVal AFI As Byte = 0) As Boolean
-        SetReaderMode(CByte(Mode1), CByte(Mode2), AFI)
+        Return SetReaderMode(CByte(Mode1), CByte(Mode2), AFI)
     End Function
 
     Public Function SetReaderMode(ByVal Mode2 As LEDAudioModes, Optional ByVal AFI As Byte = 0) As Boolean
-        SetReaderMode(ReaderMode1.SET_LED_AUDIO, CByte(Mode2), AFI)
+        Return SetReaderMode(ReaderMode1.SET_LED_AUDIO, CByte(Mode2), AFI)
     End Function
 
     Private Function SetReaderMode(ByVal mode1Value As Byte, ByVal mode2Value As Byte, Optional ByVal afiValue As Byte = 0) As Boolean

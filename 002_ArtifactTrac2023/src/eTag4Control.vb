@@ -161,9 +161,9 @@ Public Class eTag4Control
             Return m_AutoScanning
         End Get
         Set(ByVal Value As Boolean)
-            ' The wait handles are created in Start, so setting this before Start throws. The
-            ' setter reads and changes only the wait handle, while the getter returns
-            ' m_AutoScanning. Only turning scanning off raises StatusChange here.
+            ' The wait handles are created in Start, so setting this before Start throws. Only
+            ' turning scanning off raises StatusChange here.
+            m_AutoScanning = Value
             If (m_eventAutoScanning.WaitOne(0, False) = True) Then
                 'Yes, Value is set. If Value is false, disable it
                 If Not Value Then  'Reset event which disables auto-scanning
@@ -238,6 +238,8 @@ Public Class eTag4Control
         'Startup a thread with our serial port
         'Ensure its only started if not already doing so, 
         If m_IsStarted = False Then
+            ' A worker that Stop left running ends before the new reader is made.
+            If m_thread IsNot Nothing Then m_thread.Join()
             m_RFIDReader = New eTag4()
 
             If m_InitializationQueue Is Nothing Then
@@ -303,8 +305,8 @@ Public Class eTag4Control
         Dim iPort As Integer = -1
         DebugMSG("Thread Started on port {0}", m_ComPort)
         Dim arHandles() As System.Threading.WaitHandle = New System.Threading.WaitHandle() {m_eventStopped, m_eventAutoScanning, m_eventReadTagDataCmd, m_eventWriteTagDataCmd}
-        ' Any exception, including one from an event handler, jumps to the empty Catch. The thread
-        ' then ends without the disconnect or the final StatusChange below.
+        ' Any exception, including one from an event handler, jumps to the Catch, which releases
+        ' the port and lets Start run again, without the final StatusChange below.
         Try
             m_Status = ReaderTask.Initializing : RaiseEvent StatusChange(Me, m_Status) 'This fires the status change with initializing
             Gen2Initialize() 'Setup the reader & set m_IsReaderOK on success
@@ -322,6 +324,8 @@ Public Class eTag4Control
                         m_eventStopped.Reset()
                         Exit Do
                     Case 1 'AUTOSCAN
+                        ' A reader that failed is set up again before the next scan.
+                        If Not m_IsReaderOK Then Gen2Initialize()
                         If m_Status <> ReaderTask.AutoScanning Then
                             m_Status = ReaderTask.AutoScanning
                             RaiseEvent StatusChange(Me, m_Status)
@@ -365,6 +369,8 @@ Public Class eTag4Control
 
         Catch ex As Exception
             'This would also fire when listener is disposed
+            m_IsStarted = False
+            If m_RFIDReader IsNot Nothing AndAlso m_RFIDReader.IsConnected Then m_RFIDReader.Disconnect()
         End Try
 
     End Sub
@@ -637,10 +643,9 @@ Public Class eTag4Control
             End Try
         End While
 
-        ' Data is allocated at the start, so on timeout or exception listeners get the buffer with
-        ' whichever halves were copied and zeros elsewhere.
+        ' On timeout or exception listeners get Nothing, not the partly copied buffer.
         If Success = False And Not Data Is Nothing Then
-            RaiseEvent RFIDTagDataRead(Me, Data) 'This is the safe event
+            RaiseEvent RFIDTagDataRead(Me, Nothing)
         ElseIf Success = False Then
             RaiseEvent RFIDTagDataRead(Me, Nothing)
         End If

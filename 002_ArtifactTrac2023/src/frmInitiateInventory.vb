@@ -42,8 +42,8 @@ Public Class frmInitiateInventory
                 ' found, SUBMIT stays disabled too.
                 btnOK.Enabled = True
                 btnQueryDB.Enabled = False
-                lblTotalItems.Text = nTotal.ToString
             End If
+            lblTotalItems.Text = nTotal.ToString
 
             lblDatabaseStatus.Text = "Database: Complete"
         Catch ex As Exception

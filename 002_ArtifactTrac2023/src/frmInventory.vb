@@ -156,6 +156,7 @@ Public Class frmInventory
         Catch ex As Exception
             BigMessageBox.Show("The data file cannot be read! Contact your system administrator and give them the following information: " & ex.Message, "Error", MessageBoxButtons.OKCancel, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
             Me.Close()
+            Exit Sub
         End Try
         mAsciiMgr = New AsciiControl(My.Settings.HFLFCOMPort)
         mAsciiMgr.Start()
@@ -431,6 +432,8 @@ Public Class frmInventory
                 LastTagId = mAsciiMgr.tagInfo
                 currentArtifact = tmpArtifact
                 currentArtifact.RFID = LastTagId
+            Else
+                currentArtifact = Nothing
             End If
 
             StopScan(currentArtifact)

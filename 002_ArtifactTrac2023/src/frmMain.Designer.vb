@@ -93,7 +93,7 @@ Partial Class frmMain
         '
         Me.lblVersion.BackColor = System.Drawing.Color.LightGray
         Me.lblVersion.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!)
-        Me.lblVersion.Location = New System.Drawing.Point(137, 649)
+        Me.lblVersion.Location = New System.Drawing.Point(137, 362)
         Me.lblVersion.Name = "lblVersion"
         Me.lblVersion.Size = New System.Drawing.Size(200, 29)
         Me.lblVersion.TabIndex = 0

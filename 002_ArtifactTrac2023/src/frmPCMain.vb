@@ -207,6 +207,8 @@ Public Class frmPCMain
         If PreWriteCheck() Then
             btnReadTagData.Enabled = False
             btnSaveData.Enabled = False
+            ' The accession number stays as it is until the write ends.
+            txtAccessionNumber.ReadOnly = True
             Dim logString As String = theArtifact.AccessionNumber & vbTab
             logString &= theArtifact.Location & vbTab
             logString &= theArtifact.LocationDate & vbTab
@@ -276,6 +278,7 @@ Public Class frmPCMain
         Else
             btnSaveData.Enabled = True
             btnReadTagData.Enabled = True
+            txtAccessionNumber.ReadOnly = False
             If result Then
                 If PostWriteCheck() Then
                     ' ResetControls leaves the accession number and tag ID on screen.
@@ -376,6 +379,9 @@ Public Class frmPCMain
                 ScanStatusLabel.ForeColor = Color.Red
                 ScanStatusLabel.Text = "Artifact is already linked to something else."
                 Return False
+            Else
+                ' A link to this same tag is made again after the write.
+                GoodData = mDbMgr.DeleteXRefByAccessionAndRFID(theArtifact.AccessionNumber, theTag.ToString)
             End If
         End If
         ' The tag may be reused only when its existing link points to this same accession number.
@@ -400,6 +406,7 @@ Public Class frmPCMain
         If Not mDbMgr.InsertXRef(theArtifact.AccessionNumber, theTag.ToString) Then
             ScanStatusLabel.ForeColor = Color.Red
             ScanStatusLabel.Text = "Tag Data was written but link creation failed. Contact Administrator."
+            Return False
         End If
         Return True
     End Function

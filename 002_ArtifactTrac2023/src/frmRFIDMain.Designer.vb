@@ -133,7 +133,7 @@ Partial Class frmRFIDMain
         '
         Me.lblVersion.BackColor = System.Drawing.Color.LightGray
         Me.lblVersion.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!)
-        Me.lblVersion.Location = New System.Drawing.Point(140, 767)
+        Me.lblVersion.Location = New System.Drawing.Point(140, 156)
         Me.lblVersion.Name = "lblVersion"
         Me.lblVersion.Size = New System.Drawing.Size(200, 22)
         Me.lblVersion.TabIndex = 0

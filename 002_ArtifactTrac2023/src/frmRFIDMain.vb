@@ -343,11 +343,11 @@ Public Class frmRFIDMain
 
         Catch ex As Exception
             RenleTro.Windows.Forms.BigMessageBox.Show("Multiple Moves: " & ex.Message, Constants.RenleTro_ArtifactTrac, MessageBoxButtons.OKCancel, MessageBoxIcon.Error)
+        Finally
+            ' This is reached however the batch ends, and resets the flag so that the next batch
+            ' starts with the marker again.
+            mIsMultiStringMove = False
         End Try
-
-        ' This is reached after the loop ends or after the catch runs, and resets the flag so that
-        ' the next batch starts with the marker again.
-        mIsMultiStringMove = False
     End Sub
 
 

@@ -197,6 +197,9 @@ Public Class frmReadTag
 
         End If
 
+        ' Each read that comes back lets the scan button stop or restart scanning again.
+        btnScan.Enabled = True
+
         'If no RFID then exit
         If buffer.Max = 0 Then
             lblStatus.Text = "Reading"

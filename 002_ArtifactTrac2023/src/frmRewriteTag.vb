@@ -116,7 +116,7 @@ Public Class frmRewriteTag
         If txtLocation.Text = "" Then
             blnAllOK = False
         End If
-        If txtLocationDate.Text = "" Then
+        If Not IsDate(txtLocationDate.Text) Then
             blnAllOK = False
         End If
         If txtLocationArea.Text = "" Then
@@ -243,6 +243,8 @@ Public Class frmRewriteTag
             ' reader must deliver at least one byte.
             If data.Max() = 0 Then
                 lblStatus.Text = My.Resources.NoTagDataMsg_0
+                ' The button can still stop the read.
+                btnRead.Enabled = True
             Else
                 ' A read is processed only while m_blnLastTagBad is False.
                 If m_blnLastTagBad = False Then
@@ -365,8 +367,7 @@ Public Class frmRewriteTag
                 m_artifact.Title = txtTitle.Text
                 m_artifact.Artist = txtArtist.Text
                 m_artifact.Location = txtLocation.Text
-                ' The date must be in the current culture's short format, as ToShortDateString
-                ' wrote it. Other text makes CDate throw after StartWrite has already run.
+                ' The date was checked with the fields, in the current culture's format.
                 m_artifact.LocationDate = CDate(txtLocationDate.Text)
                 m_artifact.LocationArea = txtLocationArea.Text
                 m_artifact.Identity = txtMovedBy.Text

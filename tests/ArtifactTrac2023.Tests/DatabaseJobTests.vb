@@ -132,13 +132,15 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub SendToFileKeepsEarlierVersionsUnderHigherNumbers()
         TestEnvironment.Prepare()
-        For Each Old As String In Directory.GetFiles(Artifact_Trac_2023.My.Settings.SavedFilePath, "Items_*")
-            File.Delete(Old)
-        Next
         Dim Db As DBManager = DBManager.GetInstance
-        Db.SendToFile("Items_00.txt", "first")
-        Db.SendToFile("Items_00.txt", "second")
-        Db.SendToFile("Items_00.txt", "third")
-        Assert.Equal({"third", "second", "first"}, {"00", "01", "02"}.Select(Function(n) File.ReadAllText(Saved("Items_" & n & ".txt"))))
+        For Each Name As String In {"Items_", "Inventory_"}
+            For Each Old As String In Directory.GetFiles(Artifact_Trac_2023.My.Settings.SavedFilePath, Name & "*")
+                File.Delete(Old)
+            Next
+            Db.SendToFile(Name & "00.txt", "first")
+            Db.SendToFile(Name & "00.txt", "second")
+            Db.SendToFile(Name & "00.txt", "third")
+            Assert.Equal({"third", "second", "first"}, {"00", "01", "02"}.Select(Function(n) File.ReadAllText(Saved(Name & n & ".txt"))))
+        Next
     End Sub
 End Class

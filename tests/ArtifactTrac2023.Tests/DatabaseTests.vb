@@ -22,6 +22,9 @@ Public Class DatabaseTests
         Assert.Equal("It's a Title", Found.Title)
         Assert.Equal(Date.Today, Found.LocationDate.Date)
 
+        Dim ByTag As Artifact = Db.getArtifactInfobyRFID("E004015000A1B2C3")
+        Assert.Equal({"VAULT 3", "Gallery", "It's a Title", "O'Keeffe", "123"}, {ByTag.Location, ByTag.LocationArea, ByTag.Title, ByTag.Artist, ByTag.Identity})
+
         Dim Items As List(Of Artifact) = Db.getItemsbyLocation("vault 3")
         Assert.Equal("1990.12", Items.Single.AccessionNumber)
         Assert.Equal("E004015000A1B2C3", Items.Single.RFID)

@@ -66,6 +66,16 @@ Public Class DeskJobTests
             Assert.StartsWith("1990.12" & vbTab & "VAULT 3" & vbTab & Date.Today.ToString("MM/dd/yyyy") & vbTab & "Gallery" & vbTab & "Sunset" & vbTab & "J. Doe" & vbTab & "123" & vbTab, Handheld.TagText(Tag))
             Assert.Equal("1990.12", DBManager.GetInstance.getXRefByRFID(Uid).Single.AccessionNumber)
 
+            ' The same tag is written again for the artifact it is linked to.
+            Search(Shown, "1990.12")
+            WaitUntil(Shown, Function() Shown.txtTitle.Text = "Sunset", "the artifact again")
+            Shown.Invoke(Sub()
+                             Shown.ScanStatusLabel.Text = ""
+                             Shown.btnSaveData.PerformClick()
+                         End Sub)
+            WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Data successfully written to tag.", "the second write")
+            Assert.Equal("1990.12", DBManager.GetInstance.getXRefByRFID(Uid).Single.AccessionNumber)
+
             ' A tag linked to one accession is refused for another.
             AddMovedArtifact("1990.13", "Dawn")
             Search(Shown, "1990.13")
@@ -99,6 +109,14 @@ Public Class DeskJobTests
             PutTag(Uid, "not an artifact")
             Shown.Invoke(Sub() Shown.btnReadTagData.PerformClick())
             WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Unable to parse data from the RFID tag.", "the parse failure")
+
+            ' A tag taken away as the read starts is a failed read.
+            WaitUntil(Shown, Function() Shown.txtTagID.Text = Uid AndAlso Shown.btnReadTagData.Enabled, "the tag again")
+            Shown.Invoke(Sub()
+                             Field.Take(Uid)
+                             Shown.btnReadTagData.PerformClick()
+                         End Sub)
+            WaitUntil(Shown, Function() Shown.ScanStatusLabel.Text = "Failed to read data from the RFID tag.", "the failed read")
         Finally
             CloseAll(Done)
         End Try

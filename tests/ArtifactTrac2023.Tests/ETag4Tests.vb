@@ -82,6 +82,13 @@ Public Class ETag4Tests
     End Sub
 
     <Fact>
+    Public Sub SetReaderModeTakesTheSetupReply()
+        Dim Request As String = Nothing
+        Assert.True(Exchange(Function() Reader.SetReaderMode(eTag4.ReaderMode1.RSSI, eTag4.ReaderWiegandMode2.ReaderSetting), Request, ETag4Reader.Frame(0, &HED, {&H13, &H5, 0, 0, 0})))
+        Assert.Equal(0, Reader.LastStatusCode)
+    End Sub
+
+    <Fact>
     Public Sub AnErrorFrameFailsTheCommandWithItsCode()
         Dim Data() As Byte = Nothing
         Dim Request As String = Nothing

@@ -102,6 +102,13 @@ Public Class HandheldJobTests
             WaitUntil(Shown, Function() Shown.btnWrite.Enabled, "the tag's data in the boxes")
             Assert.Equal("Sunset", CStr(Shown.Invoke(Function() Shown.txtTitle.Text)))
 
+            ' A date that is not one is refused before the write starts.
+            Shown.Invoke(Sub()
+                             Shown.txtLocationDate.Text = "soon"
+                             Shown.btnWrite.PerformClick()
+                         End Sub)
+            Assert.Equal("Please use Rewrite search, fill all fields", CStr(Shown.Invoke(Function() Shown.lblStatus.Text)))
+
             Shown.Invoke(Sub()
                              Shown.txtTitle.Text = "Sunset at Sea"
                              Shown.txtLocationDate.Text = New Date(2024, 2, 1).ToShortDateString

@@ -38,6 +38,10 @@ Public Class StartAndFormsTests
         ' Shared fields when it compiles this method, before Prepare has set the folder.
         Dim Log As String = IO.Path.Combine(Artifact_Trac_2023.My.Settings.SavedFilePath, "logifyNET - DEFAULT.txt", "Debug_" & Date.Now.ToString("yyyyMMdd") & ".log")
         Assert.Contains("Created Main Form", IO.File.ReadAllText(Log))
+        ' A message that opens a step, ending in "...", is logged as well.
+        Dim LogStep As Action = Sub() ControlApp.DebugLog("Opening the reader...")
+        LogStep()
+        Assert.Contains("Opening the reader...", IO.File.ReadAllText(Log))
         Artifact_Trac_2023.My.Settings.LogDebug = False
     End Sub
 
