@@ -848,7 +848,7 @@ Public Class S002Scanner
         m_ErrorCode = NO_ERROR
         If (m_ComPortHandle = -1) Then
             If ((EIndx < 0) OrElse (EIndx > 99)) Then
-                Return True
+                Return False
             Else
                 ' GENERIC_READ + GENERIC_WRITE sets both access bits. 0x80000000 and 0x40000000 do
                 ' not overlap, so the sum equals the OR, 0xC0000000. Share mode 0 makes the open
@@ -927,7 +927,7 @@ Public Class S002Scanner
             Case 38400
                 m_BaudRate = 38400
             Case Else
-                Return True
+                Return False
         End Select
 
         Return OpenReader(Port)

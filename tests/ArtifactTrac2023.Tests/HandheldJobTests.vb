@@ -150,6 +150,10 @@ Public Class HandheldJobTests
             WaitUntil(Shown, Function() Shown.ListViewItems.Items(0).Text = "FOUND", "the tag on the reader to be found")
             Assert.False(CBool(Shown.Invoke(Function() Shown.ListViewItems.Items(1).Checked)))
 
+            ' A tag that holds no artifact is reported, not taken for the one found before it.
+            PutTag("E004015000D4E5F6", "not an artifact")
+            Answer("No Valid Code Found", DialogResult.OK)
+
             Shown.Invoke(Sub() Shown.btnExit.BeginInvoke(New MethodInvoker(AddressOf Shown.btnExit.PerformClick)))
             Answer("Save Changes?", DialogResult.OK)
             WaitForForm(Of frmUpdateDB)()
