@@ -644,9 +644,7 @@ Public Class eTag4Control
         End While
 
         ' On timeout or exception listeners get Nothing, not the partly copied buffer.
-        If Success = False And Not Data Is Nothing Then
-            RaiseEvent RFIDTagDataRead(Me, Nothing)
-        ElseIf Success = False Then
+        If Success = False Then
             RaiseEvent RFIDTagDataRead(Me, Nothing)
         End If
         DebugMSG("Exiting ReadTagDataTask")
