@@ -117,7 +117,7 @@ namespace ObleMex.Rfid.SimpleProtocol
         {
             get
             {
-                return Parameters.Count > 1 && Parameters[1].Name == "Result";
+                return Parameters.Count > SimpleResponseResult.IndexOfResult && Parameters[SimpleResponseResult.IndexOfResult].Name == "Result";
             }
         }
 

@@ -27,26 +27,26 @@ namespace ObleMex.Rfid.SimpleProtocol.Commands
 
         public byte Flags
         {
-            get { return ((ISimpleParameters)this).Byte(1).Value; }
-            set { ((ISimpleParameters)this).Byte(1).Value = value; }
+            get { return this.Byte(1).Value; }
+            set { this.Byte(1).Value = value; }
         }
 
         public byte Command
         {
-            get { return ((ISimpleParameters)this).Byte(2).Value; }
-            set { ((ISimpleParameters)this).Byte(2).Value = value; }
+            get { return this.Byte(2).Value; }
+            set { this.Byte(2).Value = value; }
         }
 
         public DataBlock Data
         {
-            get { return ((ISimpleParameters)this).ByteArray(3).Value; }
-            set { ((ISimpleParameters)this).ByteArray(3).Value = value; }
+            get { return this.ByteArray(3).Value; }
+            set { this.ByteArray(3).Value = value; }
         }
 
         public byte BufferSize
         {
-            get { return ((ISimpleParameters)this).Byte(4).Value; }
-            set { ((ISimpleParameters)this).Byte(4).Value = value; }
+            get { return this.Byte(4).Value; }
+            set { this.Byte(4).Value = value; }
         }
     }
 }

@@ -16,7 +16,7 @@ namespace ObleMex.Rfid.SimpleProtocol.Commands
 
         public DataBlock SystemInfo
         {
-            get { return ((ISimpleParameters)this).ByteArray("SystemInfo").Value; }
+            get { return this.ByteArray("SystemInfo").Value; }
         }
     }
 }

@@ -24,14 +24,14 @@ namespace ObleMex.Rfid.SimpleProtocol.Commands
         public UInt16 BlockNumber
         {
             // Positions 1 and 2 follow the order declared in the constructor.
-            get { return ((ISimpleParameters)this).UInt16(1).Value; }
-            set { ((ISimpleParameters)this).UInt16(1).Value = value; }
+            get { return this.UInt16(1).Value; }
+            set { this.UInt16(1).Value = value; }
         }
 
         public byte BufferSize
         {
-            get { return ((ISimpleParameters)this).Byte(2).Value; }
-            set { ((ISimpleParameters)this).Byte(2).Value = value; }
+            get { return this.Byte(2).Value; }
+            set { this.Byte(2).Value = value; }
         }
     }
 }

@@ -19,7 +19,7 @@ namespace ObleMex.Rfid.SimpleProtocol.Commands
         public DataBlock BlockData
         {
             // Position 2 follows the result field added by the base class.
-            get { return ((ISimpleParameters)this).ByteArray(2).Value; }
+            get { return this.ByteArray(2).Value; }
         }
     }
 }

@@ -19,8 +19,8 @@ namespace ObleMex.Rfid.SimpleProtocol.Commands
         public byte Page
         {
             // Position 1 is the only parameter, Page.
-            get { return ((ISimpleParameters)this).Byte(1).Value; }
-            set { ((ISimpleParameters)this).Byte(1).Value = value; }
+            get { return this.Byte(1).Value; }
+            set { this.Byte(1).Value = value; }
         }
     }
 }

@@ -18,8 +18,8 @@ namespace ObleMex.Rfid.SimpleProtocol.Commands
 
         public byte Address
         {
-            get { return ((ISimpleParameters)this).Byte(1).Value; }
-            set { ((ISimpleParameters)this).Byte(1).Value = value; }
+            get { return this.Byte(1).Value; }
+            set { this.Byte(1).Value = value; }
         }
     }
 }

@@ -41,18 +41,17 @@ namespace ObleMex.Rfid.SimpleProtocol.Parameters
             // comparison, so the call returns false without reading.
             if (index + 4 <= line?.Length)
             {
-                // Only the order of the two bytes is fixed here; which one is the high byte
-                // depends on IsMsbFirst below.
-                byte msb = byte.Parse(line.Substring(index, 2), System.Globalization.NumberStyles.HexNumber);
-                byte lsb = byte.Parse(line.Substring(index + 2, 2), System.Globalization.NumberStyles.HexNumber);
+                // Which of the two bytes is the high byte depends on IsMsbFirst below.
+                byte firstByte = byte.Parse(line.Substring(index, 2), System.Globalization.NumberStyles.HexNumber);
+                byte secondByte = byte.Parse(line.Substring(index + 2, 2), System.Globalization.NumberStyles.HexNumber);
                 if (IsMsbFirst)
                 {
-                    Value = (ushort)((msb << 8) + lsb);
+                    Value = (ushort)((firstByte << 8) + secondByte);
                 }
                 else
                 {
                     // Little-endian case: "3412" is read back as 0x1234, mirroring AppendHexTo.
-                    Value = (ushort)((lsb << 8) + msb);
+                    Value = (ushort)((secondByte << 8) + firstByte);
                 }
 
                 // The index advances only on success, so a failed parse leaves the caller's
