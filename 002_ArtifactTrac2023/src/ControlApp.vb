@@ -9,7 +9,7 @@ Class ControlApp
     <STAThread()>
     Public Shared Sub Main(ByVal args As String())
         If My.Settings.SavedFilePath = "" Then
-            My.Settings.SavedFilePath = System.IO.Path.GetDirectoryName(My.Computer.FileSystem.SpecialDirectories.MyDocuments).ToString & "\EXAMPLE\EXAMPLE.db"
+            My.Settings.SavedFilePath = System.IO.Path.GetDirectoryName(My.Computer.FileSystem.SpecialDirectories.MyDocuments) & "\EXAMPLE\EXAMPLE.db"
             My.Settings.Save()
             LogDirectory = My.Settings.SavedFilePath
             LogFile = LogDirectory & "\logifyNET - DEFAULT.txt"

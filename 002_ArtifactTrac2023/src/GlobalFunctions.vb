@@ -30,7 +30,7 @@ Module GlobalFunctions
             ' Compares the number after the first three characters, so COM2 sorts before COM10.
             Dim p1 As Integer = CInt(CType(x, String).Substring(3))    'Get the Number part of our Serial Port from X
             Dim p2 As Integer = CInt(CType(y, String).Substring(3))    'Get the Number part of our Serial Port from Y
-            Return CInt(p1.CompareTo(p2))
+            Return p1.CompareTo(p2)
         End Function
     End Class
 End Module

@@ -73,10 +73,6 @@ Partial Module Utilities
         Return message
     End Function
 
-    Function SubLast14(ByVal message As String) As String
-        Return writeToEventLogBigMes(message)
-    End Function
-
     Sub ShowMsg(ByVal mLineOfInfo As String, ByVal ParamArray parameters() As Object)
         AppendToFileWithTimeStampMultipleLines(mLineOfInfo, parameters)
         MsgBox(String.Format(mLineOfInfo, parameters), MsgBoxStyle.Exclamation)

@@ -112,7 +112,7 @@ Public Class frmBarcode
         End If
         mBarcode = e.Barcode
         txtBarcode.Text = mBarcode
-        If CStr(txtBarcode.Text) <> "" Then
+        If txtBarcode.Text <> "" Then
             Me.mEventState = EventState.Waiting
             DisplayEventState()
             ' On a modal form, setting DialogResult closes it, so a non-empty scan ends the

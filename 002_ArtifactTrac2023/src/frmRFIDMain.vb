@@ -391,7 +391,7 @@ Public Class frmRFIDMain
 
     Private Sub ConfigureDesktopReaderToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfigureDesktopReaderToolStripMenuItem.Click
         ' Using disposes the options dialog once it closes.
-        Using dialog As OptionsDialog = New OptionsDialog(False, OptionsDialog.TabPageIndex.Reader, "RFID Reader Connection")
+        Using dialog As OptionsDialog = New OptionsDialog(False, OptionsDialog.TabPageIndex.Reader, HFLFConnection)
             dialog.ShowDialog()
         End Using
     End Sub

@@ -48,7 +48,7 @@ Public Class frmReadTag
     ''' The gradient runs at 90 degrees from light blue at the top to navy. It covers the full width
     ''' and stops 25 px short of the form height.
     ''' </summary>
-    Private Sub Frave_Paint(sender As Object, e As PaintEventArgs) Handles MyBase.Paint
+    Private Sub frmReadTag_Paint(sender As Object, e As PaintEventArgs) Handles MyBase.Paint
         Dim rect As Rectangle = New Rectangle(0, 0, Me.Width - 1, Me.Height - 25)
         Dim lineargradientbrush As LinearGradientBrush
         lineargradientbrush = New LinearGradientBrush(rect, Color.FromArgb(127, 153, 228), Color.Navy, 90.0F)
@@ -288,7 +288,7 @@ Public Class frmReadTag
             waveOutDevice.Volume = My.Settings.VolumeSlider
             waveOutDevice.Play()
 
-            BigMessageBox.Show(Utilities.SubLast14("Invalid Tag: Not an Artifact Trac Tag"), "Invalid Tag", MessageBoxButtons.OKCancel, icon:=MessageBoxIcon.Hand, defaultButton:=MessageBoxDefaultButton.Button1)
+            BigMessageBox.Show(Utilities.writeToEventLogBigMes("Invalid Tag: Not an Artifact Trac Tag"), "Invalid Tag", MessageBoxButtons.OKCancel, icon:=MessageBoxIcon.Hand, defaultButton:=MessageBoxDefaultButton.Button1)
 
         End If
 

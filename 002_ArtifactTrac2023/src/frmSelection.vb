@@ -6,7 +6,7 @@ Public Class frmSelection
 
     Private _artifacts As List(Of Artifact)
 
-    Private Sub Form3_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmSelection_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         _fileDatabase = DBManager.GetInstance
 
         If Not _fileDatabase.IsOpen Then

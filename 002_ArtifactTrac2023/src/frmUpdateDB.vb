@@ -3,7 +3,7 @@ Imports RenleTro.Windows.Forms
 Imports Artifact_Trac_2023.DBManager
 Public Class frmUpdateDB
     Private mFileData As String
-    Public mCurrentMoveFileName As String = "CurrentMoves.dat"
+    Public mCurrentMoveFileName As String = Utilities.RECORD_FILE
     Private mCurrentFileData As String
     Private mbCurrentLocationUpdatesDB As Boolean
     Private mDB As DBManager
