@@ -21,7 +21,7 @@ Public Class DBManager
     ''' <summary>
     ''' Ending of the log files in the program's folder that frmPCMain deletes after ten days.
     ''' </summary>
-    Public Const FileNameStart As String = "_ArtTracDB.log"
+    Public Const FileNameEnding As String = "_ArtTracDB.log"
 
     ''' <summary>
     ''' Created when the class is first used. The Protected constructor lets only this class and

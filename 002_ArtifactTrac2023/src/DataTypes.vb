@@ -22,14 +22,14 @@ Public Module DataTypes
     ''' </summary>
     Public Class C320Data
 
-        Private mstrEas As Boolean
+        Private mblnEas As Boolean
         Private mbytTagData(31) As Byte
 
         Public Sub New()
         End Sub
 
         Public Sub New(ByVal EAS As Boolean, ByVal tagData() As Byte)
-            Me.mstrEas = EAS
+            Me.mblnEas = EAS
             ReDim Preserve Me.mbytTagData(31)
             ' tagData must hold at least 32 bytes or the copy throws. Only the first 32 bytes are
             ' kept.
@@ -38,7 +38,7 @@ Public Module DataTypes
 
         Public ReadOnly Property Eas() As Boolean
             Get
-                Return mstrEas
+                Return mblnEas
             End Get
         End Property
 
@@ -104,17 +104,14 @@ Public Module DataTypes
         '
         Private mstrRFIDTagID As String
         Private mintLoops As Integer
-        ''' <summary>
-        ''' The elapsed time is kept as text, not as a number.
-        ''' </summary>
-        Private msngElapsedTime As String
+        Private mstrElapsedTime As String
 
         Public Sub New(ByVal RFIDTag As String, ByVal Loops As Integer, ByVal ElapsedTime As String)
             MyBase.New()
 
             mstrRFIDTagID = RFIDTag
             mintLoops = Loops
-            msngElapsedTime = ElapsedTime
+            mstrElapsedTime = ElapsedTime
         End Sub
 
         Public ReadOnly Property RFIDTagID() As String
@@ -130,7 +127,7 @@ Public Module DataTypes
         End Property
         Public ReadOnly Property ElapsedTime() As String
             Get
-                Return msngElapsedTime
+                Return mstrElapsedTime
             End Get
         End Property
 
@@ -160,8 +157,8 @@ Public Module DataTypes
         Private TagData() As Byte
         Private mstrTagID As String = ""
 
-        Private mintFirstRead As Date = Date.Now
-        Private mintLastRead As Date = Date.Now
+        Private mdatFirstRead As Date = Date.Now
+        Private mdatLastRead As Date = Date.Now
         Private mProtocol As RFTagType
 
         Private mBuffer1() As Byte
@@ -170,16 +167,16 @@ Public Module DataTypes
 
         Public ReadOnly Property FirstRead() As Date
             Get
-                Return mintFirstRead
+                Return mdatFirstRead
             End Get
         End Property
 
         Public Property LastRead() As Date
             Get
-                Return mintLastRead
+                Return mdatLastRead
             End Get
             Set(ByVal Value As Date)
-                mintLastRead = Value
+                mdatLastRead = Value
             End Set
         End Property
 
@@ -230,7 +227,7 @@ Public Module DataTypes
             '
             'Support Re-Read logic
             '
-            mintLastRead = lastread
+            mdatLastRead = lastread
 
         End Sub
     End Class

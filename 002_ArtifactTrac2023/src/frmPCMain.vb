@@ -91,12 +91,12 @@ Public Class frmPCMain
         Dim HasRecords As Boolean = mDbMgr.IsOpen
         '''''''Delete all log files older than X days
         Try
-            ' Deletes files in the application folder whose name ends with DBManager.FileNameStart
+            ' Deletes files in the application folder whose name ends with DBManager.FileNameEnding
             ' and that were last written more than 10 days ago. For example, on the 20th a file
             ' last written on the 9th is deleted and one written on the 11th is kept. An exception
             ' stops the loop, so later files are not checked.
             For Each Filename As String In IO.Directory.GetFiles(My.Application.Info.DirectoryPath)
-                If Filename.EndsWith(DBManager.FileNameStart) Then
+                If Filename.EndsWith(DBManager.FileNameEnding) Then
                     Dim last_write As DateTime = IO.File.GetLastWriteTime(Filename)
                     If last_write < Date.Now.AddDays(-10) Then
                         IO.File.Delete(Filename)
