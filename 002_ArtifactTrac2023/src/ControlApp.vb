@@ -4,7 +4,12 @@ Class ControlApp
     ''' Read when the class is first used; Main reads it again when it gives the path its default.
     ''' </summary>
     Public Shared LogDirectory As String = My.Settings.SavedFilePath
-    Private Shared LogFile As String = LogDirectory & "\logifyNET - DEFAULT.txt"
+
+    Private Shared ReadOnly Property LogFile As String
+        Get
+            Return LogDirectory & "\logifyNET - DEFAULT.txt"
+        End Get
+    End Property
 
     <STAThread()>
     Public Shared Sub Main(ByVal args As String())
@@ -12,7 +17,6 @@ Class ControlApp
             My.Settings.SavedFilePath = System.IO.Path.GetDirectoryName(My.Computer.FileSystem.SpecialDirectories.MyDocuments) & "\EXAMPLE\EXAMPLE.db"
             My.Settings.Save()
             LogDirectory = My.Settings.SavedFilePath
-            LogFile = LogDirectory & "\logifyNET - DEFAULT.txt"
         End If
 
         ' Written only if logging was already on from saved settings; the command-line switch is
