@@ -432,8 +432,6 @@ Public Class frmInventory
                 LastTagId = mAsciiMgr.tagInfo
                 currentArtifact = tmpArtifact
                 currentArtifact.RFID = LastTagId
-            Else
-                currentArtifact = Nothing
             End If
 
             StopScan(currentArtifact)

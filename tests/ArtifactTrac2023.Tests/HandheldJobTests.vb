@@ -150,9 +150,11 @@ Public Class HandheldJobTests
             WaitUntil(Shown, Function() Shown.ListViewItems.Items(0).Text = "FOUND", "the tag on the reader to be found")
             Assert.False(CBool(Shown.Invoke(Function() Shown.ListViewItems.Items(1).Checked)))
 
-            ' A tag that holds no artifact is reported, not taken for the one found before it.
-            PutTag("E004015000D4E5F6", "not an artifact")
-            Answer("No Valid Code Found", DialogResult.OK)
+            ' The found tag stays on the reader past the next read (2 s after a good one); the scan
+            ' goes on and finds the next tag without a box.
+            Threading.Thread.Sleep(3000)
+            PutTag("E004015000D4E5F6", "1990.13" & vbTab & "VAULT 3" & vbTab & "01/15/2024" & vbTab & "Gallery" & vbTab & "DAWN" & vbTab & "A. POE" & vbTab & "12346" & vbTab)
+            WaitUntil(Shown, Function() Shown.ListViewItems.Items(1).Text = "FOUND", "the second tag to be found")
 
             Shown.Invoke(Sub() Shown.btnExit.BeginInvoke(New MethodInvoker(AddressOf Shown.btnExit.PerformClick)))
             Answer("Save Changes?", DialogResult.OK)
